@@ -1,0 +1,853 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
+        Me.rdLineButton = New System.Windows.Forms.Button()
+        Me.StopButton = New System.Windows.Forms.Button()
+        Me.rdwavButton = New System.Windows.Forms.Button()
+        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.PictureBox2 = New System.Windows.Forms.PictureBox()
+        Me.PictureBox1 = New System.Windows.Forms.PictureBox()
+        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.Panel3 = New System.Windows.Forms.Panel()
+        Me.ZoomLabel8 = New System.Windows.Forms.Label()
+        Me.ZoomLabel1 = New System.Windows.Forms.Label()
+        Me.ZoomLabel2 = New System.Windows.Forms.Label()
+        Me.ZoomLabel3 = New System.Windows.Forms.Label()
+        Me.ZoomLabel4 = New System.Windows.Forms.Label()
+        Me.ZoomLabel5 = New System.Windows.Forms.Label()
+        Me.ZoomLabel6 = New System.Windows.Forms.Label()
+        Me.ZoomLabel7 = New System.Windows.Forms.Label()
+        Me.AttCB = New System.Windows.Forms.CheckBox()
+        Me.GainLabel = New System.Windows.Forms.Label()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.TrackBar2 = New System.Windows.Forms.TrackBar()
+        Me.TrackBar1 = New System.Windows.Forms.TrackBar()
+        Me.SpdTrackBar = New System.Windows.Forms.TrackBar()
+        Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
+        Me.Timer0 = New System.Windows.Forms.Timer(Me.components)
+        Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
+        Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
+        Me.ExitToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ChecksumMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MDToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.CRCToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MakeMessage = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AreYouSureToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SoundcardToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SettingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ScrollMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.wGaussian = New System.Windows.Forms.ToolStripMenuItem()
+        Me.wBlackman = New System.Windows.Forms.ToolStripMenuItem()
+        Me.wHamming = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ExpandMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.HideToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.wBartlett = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Nlimit = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Average = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Av1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Av2 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.NoAve = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ABLToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Peakn = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ColourToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.GrayItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.LightBlue = New System.Windows.Forms.ToolStripMenuItem()
+        Me.BlueWhiteItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MultiItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SepItem = New System.Windows.Forms.ToolStripSeparator()
+        Me.SelColourItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ChoseItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.wHanning = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ErrorsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.recButton = New System.Windows.Forms.Button()
+        Me.InvLabel = New System.Windows.Forms.Label()
+        Me.MuteLabel = New System.Windows.Forms.Label()
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.dlyLAB = New System.Windows.Forms.Label()
+        Me.spdLabel = New System.Windows.Forms.Label()
+        Me.ResLabel = New System.Windows.Forms.Label()
+        Me.Panel4 = New System.Windows.Forms.Panel()
+        Me.ColorDialog1 = New System.Windows.Forms.ColorDialog()
+        Me.pctlabel = New System.Windows.Forms.Label()
+        Me.Panel5 = New System.Windows.Forms.Panel()
+        Me.PictureBox3 = New System.Windows.Forms.PictureBox()
+        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.p3Selected = New System.Windows.Forms.ToolStripMenuItem()
+        Me.p3bluewhite = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Panel1.SuspendLayout()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Panel3.SuspendLayout()
+        CType(Me.TrackBar2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.TrackBar1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SpdTrackBar, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.MenuStrip1.SuspendLayout()
+        Me.Panel4.SuspendLayout()
+        Me.Panel5.SuspendLayout()
+        CType(Me.PictureBox3, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.ContextMenuStrip1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'rdLineButton
+        '
+        Me.rdLineButton.Enabled = False
+        Me.rdLineButton.Location = New System.Drawing.Point(58, 26)
+        Me.rdLineButton.Name = "rdLineButton"
+        Me.rdLineButton.Size = New System.Drawing.Size(50, 23)
+        Me.rdLineButton.TabIndex = 6
+        Me.rdLineButton.Text = "Line"
+        Me.rdLineButton.UseVisualStyleBackColor = True
+        '
+        'StopButton
+        '
+        Me.StopButton.Enabled = False
+        Me.StopButton.Location = New System.Drawing.Point(58, 51)
+        Me.StopButton.Name = "StopButton"
+        Me.StopButton.Size = New System.Drawing.Size(50, 23)
+        Me.StopButton.TabIndex = 7
+        Me.StopButton.Text = "Stop"
+        Me.StopButton.UseVisualStyleBackColor = True
+        '
+        'rdwavButton
+        '
+        Me.rdwavButton.Enabled = False
+        Me.rdwavButton.Location = New System.Drawing.Point(58, 1)
+        Me.rdwavButton.Name = "rdwavButton"
+        Me.rdwavButton.Size = New System.Drawing.Size(50, 23)
+        Me.rdwavButton.TabIndex = 5
+        Me.rdwavButton.Text = ".wav"
+        Me.rdwavButton.UseVisualStyleBackColor = True
+        '
+        'Panel1
+        '
+        Me.Panel1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Panel1.Controls.Add(Me.PictureBox2)
+        Me.Panel1.Controls.Add(Me.PictureBox1)
+        Me.Panel1.Location = New System.Drawing.Point(12, 27)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(643, 308)
+        Me.Panel1.TabIndex = 7
+        '
+        'PictureBox2
+        '
+        Me.PictureBox2.BackColor = System.Drawing.Color.Black
+        Me.PictureBox2.Location = New System.Drawing.Point(4, 3)
+        Me.PictureBox2.Name = "PictureBox2"
+        Me.PictureBox2.Size = New System.Drawing.Size(32, 300)
+        Me.PictureBox2.TabIndex = 1
+        Me.PictureBox2.TabStop = False
+        '
+        'PictureBox1
+        '
+        Me.PictureBox1.BackColor = System.Drawing.Color.Black
+        Me.PictureBox1.Location = New System.Drawing.Point(36, 3)
+        Me.PictureBox1.Name = "PictureBox1"
+        Me.PictureBox1.Size = New System.Drawing.Size(600, 300)
+        Me.PictureBox1.TabIndex = 0
+        Me.PictureBox1.TabStop = False
+        Me.ToolTip1.SetToolTip(Me.PictureBox1, "Mouse wheel for spectrum," & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "click&drag " & _
+        "for ticker, ABL")
+        '
+        'Timer1
+        '
+        Me.Timer1.Interval = 25
+        '
+        'Panel3
+        '
+        Me.Panel3.BackColor = System.Drawing.SystemColors.Control
+        Me.Panel3.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Panel3.Controls.Add(Me.ZoomLabel8)
+        Me.Panel3.Controls.Add(Me.ZoomLabel1)
+        Me.Panel3.Controls.Add(Me.ZoomLabel2)
+        Me.Panel3.Controls.Add(Me.ZoomLabel3)
+        Me.Panel3.Controls.Add(Me.ZoomLabel4)
+        Me.Panel3.Controls.Add(Me.ZoomLabel5)
+        Me.Panel3.Controls.Add(Me.ZoomLabel6)
+        Me.Panel3.Controls.Add(Me.ZoomLabel7)
+        Me.Panel3.Controls.Add(Me.AttCB)
+        Me.Panel3.Controls.Add(Me.GainLabel)
+        Me.Panel3.Controls.Add(Me.Label2)
+        Me.Panel3.Controls.Add(Me.TrackBar2)
+        Me.Panel3.Controls.Add(Me.TrackBar1)
+        Me.Panel3.Location = New System.Drawing.Point(661, 147)
+        Me.Panel3.Name = "Panel3"
+        Me.Panel3.Size = New System.Drawing.Size(116, 126)
+        Me.Panel3.TabIndex = 9
+        '
+        'ZoomLabel8
+        '
+        Me.ZoomLabel8.AutoSize = True
+        Me.ZoomLabel8.BackColor = System.Drawing.SystemColors.Control
+        Me.ZoomLabel8.Location = New System.Drawing.Point(4, 5)
+        Me.ZoomLabel8.Name = "z8"
+        Me.ZoomLabel8.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel8.TabIndex = 25
+        Me.ZoomLabel8.Text = "8Hz"
+        '
+        'ZoomLabel1
+        '
+        Me.ZoomLabel1.AutoSize = True
+        Me.ZoomLabel1.Location = New System.Drawing.Point(4, 110)
+        Me.ZoomLabel1.Name = "z1"
+        Me.ZoomLabel1.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel1.TabIndex = 20
+        Me.ZoomLabel1.Text = "1Hz"
+        '
+        'ZoomLabel2
+        '
+        Me.ZoomLabel2.AutoSize = True
+        Me.ZoomLabel2.Location = New System.Drawing.Point(4, 95)
+        Me.ZoomLabel2.Name = "z2"
+        Me.ZoomLabel2.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel2.TabIndex = 24
+        Me.ZoomLabel2.Text = "2Hz"
+        '
+        'ZoomLabel3
+        '
+        Me.ZoomLabel3.AutoSize = True
+        Me.ZoomLabel3.Location = New System.Drawing.Point(4, 80)
+        Me.ZoomLabel3.Name = "z3"
+        Me.ZoomLabel3.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel3.TabIndex = 23
+        Me.ZoomLabel3.Text = "3Hz"
+        '
+        'ZoomLabel4
+        '
+        Me.ZoomLabel4.AutoSize = True
+        Me.ZoomLabel4.Location = New System.Drawing.Point(4, 65)
+        Me.ZoomLabel4.Name = "z4"
+        Me.ZoomLabel4.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel4.TabIndex = 22
+        Me.ZoomLabel4.Text = "4Hz"
+        '
+        'ZoomLabel5
+        '
+        Me.ZoomLabel5.AutoSize = True
+        Me.ZoomLabel5.Location = New System.Drawing.Point(3, 50)
+        Me.ZoomLabel5.Name = "z5"
+        Me.ZoomLabel5.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel5.TabIndex = 21
+        Me.ZoomLabel5.Text = "5Hz"
+        '
+        'ZoomLabel6
+        '
+        Me.ZoomLabel6.AutoSize = True
+        Me.ZoomLabel6.Location = New System.Drawing.Point(4, 35)
+        Me.ZoomLabel6.Name = "z6"
+        Me.ZoomLabel6.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel6.TabIndex = 20
+        Me.ZoomLabel6.Text = "6Hz"
+        '
+        'ZoomLabel7
+        '
+        Me.ZoomLabel7.AutoSize = True
+        Me.ZoomLabel7.Location = New System.Drawing.Point(4, 20)
+        Me.ZoomLabel7.Name = "z7"
+        Me.ZoomLabel7.Size = New System.Drawing.Size(26, 13)
+        Me.ZoomLabel7.TabIndex = 17
+        Me.ZoomLabel7.Text = "7Hz"
+        '
+        'AttCB
+        '
+        Me.AttCB.AutoSize = True
+        Me.AttCB.Checked = True
+        Me.AttCB.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.AttCB.Location = New System.Drawing.Point(96, 109)
+        Me.AttCB.Name = "AttCB"
+        Me.AttCB.Size = New System.Drawing.Size(15, 14)
+        Me.AttCB.TabIndex = 16
+        Me.ToolTip1.SetToolTip(Me.AttCB, "Att")
+        Me.AttCB.UseVisualStyleBackColor = True
+        '
+        'GainLabel
+        '
+        Me.GainLabel.AutoSize = True
+        Me.GainLabel.Location = New System.Drawing.Point(77, 4)
+        Me.GainLabel.Name = "GainLabel"
+        Me.GainLabel.Size = New System.Drawing.Size(29, 13)
+        Me.GainLabel.TabIndex = 15
+        Me.GainLabel.Text = "Gain"
+        Me.ToolTip1.SetToolTip(Me.GainLabel, "Red Flash line overload")
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(36, 4)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(31, 13)
+        Me.Label2.TabIndex = 2
+        Me.Label2.Text = "Base"
+        '
+        'TrackBar2
+        '
+        Me.TrackBar2.AutoSize = False
+        Me.TrackBar2.BackColor = System.Drawing.SystemColors.Control
+        Me.TrackBar2.LargeChange = 1
+        Me.TrackBar2.Location = New System.Drawing.Point(78, 17)
+        Me.TrackBar2.Maximum = 20
+        Me.TrackBar2.Minimum = 1
+        Me.TrackBar2.Name = "TrackBar2"
+        Me.TrackBar2.Orientation = System.Windows.Forms.Orientation.Vertical
+        Me.TrackBar2.Size = New System.Drawing.Size(30, 104)
+        Me.TrackBar2.TabIndex = 1
+        Me.ToolTip1.SetToolTip(Me.TrackBar2, "Brightness")
+        Me.TrackBar2.Value = 12
+        '
+        'TrackBar1
+        '
+        Me.TrackBar1.AutoSize = False
+        Me.TrackBar1.BackColor = System.Drawing.SystemColors.Control
+        Me.TrackBar1.Location = New System.Drawing.Point(41, 17)
+        Me.TrackBar1.Maximum = 64
+        Me.TrackBar1.Name = "TrackBar1"
+        Me.TrackBar1.Orientation = System.Windows.Forms.Orientation.Vertical
+        Me.TrackBar1.Size = New System.Drawing.Size(30, 104)
+        Me.TrackBar1.TabIndex = 0
+        Me.ToolTip1.SetToolTip(Me.TrackBar1, "Noise reject" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "and ABL delay")
+        '
+        'SpdTrackBar
+        '
+        Me.SpdTrackBar.AutoSize = False
+        Me.SpdTrackBar.BackColor = System.Drawing.SystemColors.ControlLight
+        Me.SpdTrackBar.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.SpdTrackBar.LargeChange = 1
+        Me.SpdTrackBar.Location = New System.Drawing.Point(181, 337)
+        Me.SpdTrackBar.Maximum = 32
+        Me.SpdTrackBar.Minimum = 1
+        Me.SpdTrackBar.Name = "SpdTrackBar"
+        Me.SpdTrackBar.RightToLeft = System.Windows.Forms.RightToLeft.Yes
+        Me.SpdTrackBar.Size = New System.Drawing.Size(356, 16)
+        Me.SpdTrackBar.TabIndex = 18
+        Me.SpdTrackBar.TickStyle = System.Windows.Forms.TickStyle.None
+        Me.SpdTrackBar.Value = 2
+        '
+        'Timer2
+        '
+        Me.Timer2.Interval = 20
+        '
+        'OpenFileDialog1
+        '
+        Me.OpenFileDialog1.FileName = "OpenFileDialog1"
+        Me.OpenFileDialog1.Filter = "wav files|*.wav"
+        '
+        'MenuStrip1
+        '
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExitToolStripMenuItem1, Me.SoundcardToolStripMenuItem, Me.SettingToolStripMenuItem, Me.AboutToolStripMenuItem, Me.ErrorsToolStripMenuItem})
+        Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
+        Me.MenuStrip1.Name = "MenuStrip1"
+        Me.MenuStrip1.Size = New System.Drawing.Size(780, 24)
+        Me.MenuStrip1.TabIndex = 13
+        Me.MenuStrip1.Text = "MenuStrip1"
+        '
+        'ExitToolStripMenuItem1
+        '
+        Me.ExitToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MakeMessage, Me.ChecksumMenuItem, Me.AreYouSureToolStripMenuItem})
+        Me.ExitToolStripMenuItem1.Name = "ExitToolStripMenuItem1"
+        Me.ExitToolStripMenuItem1.Size = New System.Drawing.Size(42, 20)
+        Me.ExitToolStripMenuItem1.Text = "Files"
+        '
+        'ChecksumMenuItem
+        '
+        Me.ChecksumMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MDToolStripMenuItem, Me.CRCToolStripMenuItem})
+        Me.ChecksumMenuItem.Name = "ChecksumMenuItem"
+        Me.ChecksumMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.ChecksumMenuItem.Text = "Checksums"
+        Me.ChecksumMenuItem.Visible = False
+        '
+        'MDToolStripMenuItem
+        '
+        Me.MDToolStripMenuItem.Name = "MDToolStripMenuItem"
+        Me.MDToolStripMenuItem.Size = New System.Drawing.Size(109, 22)
+        Me.MDToolStripMenuItem.Text = "MD5"
+        '
+        'CRCToolStripMenuItem
+        '
+        Me.CRCToolStripMenuItem.Name = "CRCToolStripMenuItem"
+        Me.CRCToolStripMenuItem.Size = New System.Drawing.Size(109, 22)
+        Me.CRCToolStripMenuItem.Text = "CRC32"
+        '
+        'MakeMessage
+        '
+        Me.MakeMessage.Name = "MakeMessage"
+        Me.MakeMessage.Size = New System.Drawing.Size(152, 22)
+        Me.MakeMessage.Text = "MakeMessage"
+        '
+        'AreYouSureToolStripMenuItem
+        '
+        Me.AreYouSureToolStripMenuItem.Name = "AreYouSureToolStripMenuItem"
+        Me.AreYouSureToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.AreYouSureToolStripMenuItem.Text = "Exit"
+        '
+        'SoundcardToolStripMenuItem
+        '
+        Me.SoundcardToolStripMenuItem.Name = "SoundcardToolStripMenuItem"
+        Me.SoundcardToolStripMenuItem.Size = New System.Drawing.Size(76, 20)
+        Me.SoundcardToolStripMenuItem.Text = "Soundcard"
+        '
+        'SettingToolStripMenuItem
+        '
+        Me.SettingToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ScrollMenuItem1, Me.wGaussian, Me.wBlackman, Me.wHamming, Me.ExpandMenuItem, Me.HideToolStripMenuItem1, Me.wBartlett, Me.Nlimit, Me.Average, Me.ABLToolStripMenuItem1, Me.Peakn, Me.ColourToolStripMenuItem1, Me.wHanning})
+        Me.SettingToolStripMenuItem.Name = "SettingToolStripMenuItem"
+        Me.SettingToolStripMenuItem.Size = New System.Drawing.Size(56, 20)
+        Me.SettingToolStripMenuItem.Text = "Setting"
+        '
+        'ScrollMenuItem1
+        '
+        Me.ScrollMenuItem1.CheckOnClick = True
+        Me.ScrollMenuItem1.Name = "ScrollMenuItem1"
+        Me.ScrollMenuItem1.Size = New System.Drawing.Size(153, 22)
+        Me.ScrollMenuItem1.Text = "Scroll"
+        '
+        'wGaussian
+        '
+        Me.wGaussian.CheckOnClick = True
+        Me.wGaussian.Name = "wGaussian"
+        Me.wGaussian.Size = New System.Drawing.Size(153, 22)
+        Me.wGaussian.Text = "Ticker"
+        '
+        'wBlackman
+        '
+        Me.wBlackman.CheckOnClick = True
+        Me.wBlackman.Name = "wBlackman"
+        Me.wBlackman.Size = New System.Drawing.Size(153, 22)
+        Me.wBlackman.Text = "Show Time"
+        Me.wBlackman.Visible = False
+        '
+        'wHamming
+        '
+        Me.wHamming.CheckOnClick = True
+        Me.wHamming.Name = "wHamming"
+        Me.wHamming.Size = New System.Drawing.Size(153, 22)
+        Me.wHamming.Text = "Inverse"
+        Me.wHamming.Visible = False
+        '
+        'ExpandMenuItem
+        '
+        Me.ExpandMenuItem.CheckOnClick = True
+        Me.ExpandMenuItem.Name = "ExpandMenuItem"
+        Me.ExpandMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.ExpandMenuItem.Text = "Expand"
+        Me.ExpandMenuItem.ToolTipText = "Contrast and Noise Reject"
+        '
+        'HideToolStripMenuItem1
+        '
+        Me.HideToolStripMenuItem1.CheckOnClick = True
+        Me.HideToolStripMenuItem1.Name = "HideToolStripMenuItem1"
+        Me.HideToolStripMenuItem1.Size = New System.Drawing.Size(153, 22)
+        Me.HideToolStripMenuItem1.Text = "Hide Spectrum"
+        '
+        'wBartlett
+        '
+        Me.wBartlett.CheckOnClick = True
+        Me.wBartlett.Name = "wBartlett"
+        Me.wBartlett.Size = New System.Drawing.Size(153, 22)
+        Me.wBartlett.Text = "Notch"
+        Me.wBartlett.Visible = False
+        '
+        'Nlimit
+        '
+        Me.Nlimit.CheckOnClick = True
+        Me.Nlimit.Name = "Nlimit"
+        Me.Nlimit.Size = New System.Drawing.Size(153, 22)
+        Me.Nlimit.Text = "Un-Noise"
+        Me.Nlimit.ToolTipText = "Peak limiter"
+        Me.Nlimit.Visible = False
+        '
+        'Average
+        '
+        Me.Average.Checked = True
+        Me.Average.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.Average.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Av1, Me.Av2, Me.NoAve})
+        Me.Average.Name = "Average"
+        Me.Average.Size = New System.Drawing.Size(153, 22)
+        Me.Average.Text = "Average"
+        Me.Average.Visible = False
+        '
+        'Av1
+        '
+        Me.Av1.Checked = True
+        Me.Av1.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.Av1.Name = "Av1"
+        Me.Av1.Size = New System.Drawing.Size(144, 22)
+        Me.Av1.Text = "Pixel Average"
+        '
+        'Av2
+        '
+        Me.Av2.Name = "Av2"
+        Me.Av2.Size = New System.Drawing.Size(144, 22)
+        Me.Av2.Text = "Low Pass"
+        '
+        'NoAve
+        '
+        Me.NoAve.Name = "NoAve"
+        Me.NoAve.Size = New System.Drawing.Size(144, 22)
+        Me.NoAve.Text = "(No Average)"
+        '
+        'ABLToolStripMenuItem1
+        '
+        Me.ABLToolStripMenuItem1.CheckOnClick = True
+        Me.ABLToolStripMenuItem1.Name = "ABLToolStripMenuItem1"
+        Me.ABLToolStripMenuItem1.Size = New System.Drawing.Size(153, 22)
+        Me.ABLToolStripMenuItem1.Text = "ABL"
+        Me.ABLToolStripMenuItem1.ToolTipText = "Auto Base Level"
+        '
+        'Peakn
+        '
+        Me.Peakn.Name = "Peakn"
+        Me.Peakn.Size = New System.Drawing.Size(153, 22)
+        Me.Peakn.Text = "Peak"
+        Me.Peakn.ToolTipText = "Alternative to ABL," & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "depends on displayed" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "character width."
+        Me.Peakn.Visible = False
+        '
+        'ColourToolStripMenuItem1
+        '
+        Me.ColourToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.GrayItem, Me.LightBlue, Me.BlueWhiteItem, Me.MultiItem, Me.SepItem, Me.SelColourItem})
+        Me.ColourToolStripMenuItem1.Name = "ColourToolStripMenuItem1"
+        Me.ColourToolStripMenuItem1.Size = New System.Drawing.Size(153, 22)
+        Me.ColourToolStripMenuItem1.Text = "Colour"
+        '
+        'GrayItem
+        '
+        Me.GrayItem.CheckOnClick = True
+        Me.GrayItem.Name = "GrayItem"
+        Me.GrayItem.Size = New System.Drawing.Size(133, 22)
+        Me.GrayItem.Text = "Gray"
+        '
+        'LightBlue
+        '
+        Me.LightBlue.CheckOnClick = True
+        Me.LightBlue.Name = "LightBlue"
+        Me.LightBlue.Size = New System.Drawing.Size(133, 22)
+        Me.LightBlue.Text = "Light Blue"
+        '
+        'BlueWhiteItem
+        '
+        Me.BlueWhiteItem.CheckOnClick = True
+        Me.BlueWhiteItem.Name = "BlueWhiteItem"
+        Me.BlueWhiteItem.Size = New System.Drawing.Size(133, 22)
+        Me.BlueWhiteItem.Text = "Blue/White"
+        '
+        'MultiItem
+        '
+        Me.MultiItem.CheckOnClick = True
+        Me.MultiItem.Name = "MultiItem"
+        Me.MultiItem.Size = New System.Drawing.Size(133, 22)
+        Me.MultiItem.Text = "Multi"
+        '
+        'SepItem
+        '
+        Me.SepItem.Name = "SepItem"
+        Me.SepItem.Size = New System.Drawing.Size(130, 6)
+        '
+        'SelColourItem
+        '
+        Me.SelColourItem.CheckOnClick = True
+        Me.SelColourItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ChoseItem})
+        Me.SelColourItem.Name = "SelColourItem"
+        Me.SelColourItem.Size = New System.Drawing.Size(133, 22)
+        Me.SelColourItem.Text = "Selected"
+        '
+        'ChoseItem
+        '
+        Me.ChoseItem.Name = "ChoseItem"
+        Me.ChoseItem.Size = New System.Drawing.Size(118, 22)
+        Me.ChoseItem.Text = "Chooser"
+        '
+        'wHanning
+        '
+        Me.wHanning.Checked = True
+        Me.wHanning.CheckOnClick = True
+        Me.wHanning.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.wHanning.Name = "wHanning"
+        Me.wHanning.Size = New System.Drawing.Size(153, 22)
+        Me.wHanning.Text = "FFT Window"
+        Me.wHanning.ToolTipText = "Hamming..."
+        Me.wHanning.Visible = False
+        '
+        'AboutToolStripMenuItem
+        '
+        Me.AboutToolStripMenuItem.Name = "AboutToolStripMenuItem"
+        Me.AboutToolStripMenuItem.Size = New System.Drawing.Size(52, 20)
+        Me.AboutToolStripMenuItem.Text = "About"
+        '
+        'ErrorsToolStripMenuItem
+        '
+        Me.ErrorsToolStripMenuItem.Name = "ErrorsToolStripMenuItem"
+        Me.ErrorsToolStripMenuItem.Size = New System.Drawing.Size(49, 20)
+        Me.ErrorsToolStripMenuItem.Text = "Errors"
+        Me.ErrorsToolStripMenuItem.Visible = False
+        '
+        'recButton
+        '
+        Me.recButton.Location = New System.Drawing.Point(58, 1)
+        Me.recButton.Name = "recButton"
+        Me.recButton.Size = New System.Drawing.Size(50, 23)
+        Me.recButton.TabIndex = 16
+        Me.recButton.Text = "Record"
+        Me.recButton.UseVisualStyleBackColor = True
+        Me.recButton.Visible = False
+        '
+        'InvLabel
+        '
+        Me.InvLabel.BackColor = System.Drawing.SystemColors.ControlLight
+        Me.InvLabel.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.InvLabel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.InvLabel.Location = New System.Drawing.Point(6, 26)
+        Me.InvLabel.Name = "InvLabel"
+        Me.InvLabel.Size = New System.Drawing.Size(41, 15)
+        Me.InvLabel.TabIndex = 3
+        Me.InvLabel.Text = "Norm"
+        Me.InvLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        '
+        'MuteLabel
+        '
+        Me.MuteLabel.BackColor = System.Drawing.SystemColors.ControlLight
+        Me.MuteLabel.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.MuteLabel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.MuteLabel.Location = New System.Drawing.Point(6, 47)
+        Me.MuteLabel.Name = "MuteLabel"
+        Me.MuteLabel.Size = New System.Drawing.Size(41, 15)
+        Me.MuteLabel.TabIndex = 2
+        Me.MuteLabel.Text = "Mute"
+        Me.MuteLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        '
+        'dlyLAB
+        '
+        Me.dlyLAB.AutoSize = True
+        Me.dlyLAB.Location = New System.Drawing.Point(585, 338)
+        Me.dlyLAB.Name = "dlyLAB"
+        Me.dlyLAB.Size = New System.Drawing.Size(34, 13)
+        Me.dlyLAB.TabIndex = 20
+        Me.dlyLAB.Text = "Delay"
+        Me.ToolTip1.SetToolTip(Me.dlyLAB, "Window length")
+        '
+        'spdLabel
+        '
+        Me.spdLabel.AutoSize = True
+        Me.spdLabel.Location = New System.Drawing.Point(143, 338)
+        Me.spdLabel.Name = "spdLabel"
+        Me.spdLabel.Size = New System.Drawing.Size(22, 13)
+        Me.spdLabel.TabIndex = 19
+        Me.spdLabel.Text = "mS"
+        Me.ToolTip1.SetToolTip(Me.spdLabel, "Screen pixel rate")
+        '
+        'ResLabel
+        '
+        Me.ResLabel.BackColor = System.Drawing.SystemColors.ControlLight
+        Me.ResLabel.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ResLabel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.ResLabel.Location = New System.Drawing.Point(6, 5)
+        Me.ResLabel.Name = "ResLabel"
+        Me.ResLabel.Size = New System.Drawing.Size(41, 15)
+        Me.ResLabel.TabIndex = 17
+        Me.ResLabel.Text = "Reset"
+        Me.ResLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.ToolTip1.SetToolTip(Me.ResLabel, "Fix display")
+        Me.ResLabel.Visible = False
+        '
+        'Panel4
+        '
+        Me.Panel4.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Panel4.Controls.Add(Me.ResLabel)
+        Me.Panel4.Controls.Add(Me.MuteLabel)
+        Me.Panel4.Controls.Add(Me.InvLabel)
+        Me.Panel4.Controls.Add(Me.StopButton)
+        Me.Panel4.Controls.Add(Me.rdwavButton)
+        Me.Panel4.Controls.Add(Me.recButton)
+        Me.Panel4.Controls.Add(Me.rdLineButton)
+        Me.Panel4.Location = New System.Drawing.Point(661, 275)
+        Me.Panel4.Name = "Panel4"
+        Me.Panel4.Size = New System.Drawing.Size(113, 77)
+        Me.Panel4.TabIndex = 15
+        '
+        'ColorDialog1
+        '
+        Me.ColorDialog1.Color = System.Drawing.Color.Yellow
+        '
+        'pctlabel
+        '
+        Me.pctlabel.AutoSize = True
+        Me.pctlabel.Location = New System.Drawing.Point(14, 338)
+        Me.pctlabel.Name = "pctlabel"
+        Me.pctlabel.Size = New System.Drawing.Size(15, 13)
+        Me.pctlabel.TabIndex = 16
+        Me.pctlabel.Text = "%"
+        '
+        'Panel5
+        '
+        Me.Panel5.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Panel5.Controls.Add(Me.PictureBox3)
+        Me.Panel5.Location = New System.Drawing.Point(661, 27)
+        Me.Panel5.Name = "Panel5"
+        Me.Panel5.Size = New System.Drawing.Size(116, 116)
+        Me.Panel5.TabIndex = 17
+        '
+        'PictureBox3
+        '
+        Me.PictureBox3.BackColor = System.Drawing.Color.Black
+        Me.PictureBox3.ContextMenuStrip = Me.ContextMenuStrip1
+        Me.PictureBox3.Location = New System.Drawing.Point(2, 2)
+        Me.PictureBox3.Name = "PictureBox3"
+        Me.PictureBox3.Size = New System.Drawing.Size(110, 110)
+        Me.PictureBox3.TabIndex = 0
+        Me.PictureBox3.TabStop = False
+        '
+        'ContextMenuStrip1
+        '
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.p3Selected, Me.p3bluewhite})
+        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
+        Me.ContextMenuStrip1.Size = New System.Drawing.Size(134, 48)
+        '
+        'p3Selected
+        '
+        Me.p3Selected.Checked = True
+        Me.p3Selected.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.p3Selected.Name = "p3Selected"
+        Me.p3Selected.Size = New System.Drawing.Size(133, 22)
+        Me.p3Selected.Text = "Selected"
+        '
+        'p3bluewhite
+        '
+        Me.p3bluewhite.Name = "p3bluewhite"
+        Me.p3bluewhite.Size = New System.Drawing.Size(133, 22)
+        Me.p3bluewhite.Text = "Blue/White"
+        '
+        'Form1
+        '
+        Me.AllowDrop = True
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(780, 353)
+        Me.Controls.Add(Me.dlyLAB)
+        Me.Controls.Add(Me.Panel5)
+        Me.Controls.Add(Me.pctlabel)
+        Me.Controls.Add(Me.Panel4)
+        Me.Controls.Add(Me.Panel3)
+        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.spdLabel)
+        Me.Controls.Add(Me.MenuStrip1)
+        Me.Controls.Add(Me.SpdTrackBar)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Fixed3D
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MainMenuStrip = Me.MenuStrip1
+        Me.MaximizeBox = False
+        Me.MaximumSize = New System.Drawing.Size(790, 385)
+        Me.MinimumSize = New System.Drawing.Size(790, 385)
+        Me.Name = "Form1"
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide
+        Me.Text = "pelterio"
+        Me.Panel1.ResumeLayout(False)
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Panel3.ResumeLayout(False)
+        Me.Panel3.PerformLayout()
+        CType(Me.TrackBar2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.TrackBar1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SpdTrackBar, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.MenuStrip1.ResumeLayout(False)
+        Me.MenuStrip1.PerformLayout()
+        Me.Panel4.ResumeLayout(False)
+        Me.Panel5.ResumeLayout(False)
+        CType(Me.PictureBox3, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ContextMenuStrip1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents rdLineButton As System.Windows.Forms.Button
+    Friend WithEvents StopButton As System.Windows.Forms.Button
+    Friend WithEvents rdwavButton As System.Windows.Forms.Button
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents TrackBar2 As System.Windows.Forms.TrackBar
+    Friend WithEvents TrackBar1 As System.Windows.Forms.TrackBar
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Timer2 As System.Windows.Forms.Timer
+    Friend WithEvents Timer0 As System.Windows.Forms.Timer
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents ExitToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SoundcardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents AreYouSureToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents SettingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ScrollMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ABLToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HideToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents wHamming As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents wBlackman As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents wHanning As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExpandMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents wGaussian As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GainLabel As System.Windows.Forms.Label
+    Friend WithEvents InvLabel As System.Windows.Forms.Label
+    Friend WithEvents MuteLabel As System.Windows.Forms.Label
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents Average As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ChecksumMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents recButton As System.Windows.Forms.Button
+    Friend WithEvents ColourToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LightBlue As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BlueWhiteItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GrayItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents wBartlett As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColorDialog1 As System.Windows.Forms.ColorDialog
+    Friend WithEvents SepItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ErrorsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AttCB As System.Windows.Forms.CheckBox
+    Friend WithEvents MultiItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelColourItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Av2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoAve As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Av1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ChoseItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Peakn As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Nlimit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pctlabel As System.Windows.Forms.Label
+    Friend WithEvents MakeMessage As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents SpdTrackBar As System.Windows.Forms.TrackBar
+    Friend WithEvents spdLabel As System.Windows.Forms.Label
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents p3Selected As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p3bluewhite As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZoomLabel7 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel8 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel1 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel2 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel3 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel4 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel5 As System.Windows.Forms.Label
+    Friend WithEvents ZoomLabel6 As System.Windows.Forms.Label
+    Friend WithEvents dlyLAB As System.Windows.Forms.Label
+    Friend WithEvents ResLabel As System.Windows.Forms.Label
+    Friend WithEvents MDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CRCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+
+End Class
