@@ -259,7 +259,7 @@ Public Class Form6
 
     Private Sub VisitLink(ByVal link As String)
         Try
-            Process.Start(link)
+            Diagnostics.Process.Start(link)
             LinkLabel1.LinkVisited = True
         Catch ex As Exception
             MessageBox.Show("Unable to open that link now...")

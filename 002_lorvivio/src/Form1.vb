@@ -352,7 +352,7 @@ Public Class Form1
             ' CPU load is shown once every 16 processing blocks.
             pcix = pcix And &HF
             If Me.pctlabel.Visible And pcix = 0 Then
-                Dim elapsedCpuTime As TimeSpan = (Process.GetCurrentProcess.TotalProcessorTime - start)
+                Dim elapsedCpuTime As TimeSpan = (Diagnostics.Process.GetCurrentProcess.TotalProcessorTime - start)
                 ' Load is CPU time spent divided by wall time times core count. Example: 0.2 s of
                 ' CPU over 1 s on 4 cores gives 5%. ulabel holds the same ratio since starttime.
                 Dim cpuUsageTotal As Single = (elapsedCpuTime - oldcputime).TotalSeconds / (Environment.ProcessorCount * DateTime.UtcNow.Subtract(lastmonitortime).TotalSeconds)
@@ -1240,16 +1240,44 @@ ex2:
         End Try
     End Sub
 
+    ''' <summary>
+    ''' One-time start, from Form1_Shown: paint handlers, palette, menus from the saved settings, sound
+    ''' devices, then Timer0 for the startup step that checks them.
+    ''' </summary>
+    Private Sub doinit()
+        init = 1
+        AddHandler PictureBox1.Paint, AddressOf pictureBox1Paint
+        AddHandler PictureBox2.Paint, AddressOf pictureBox2Paint
+        mysetis44 = My.Settings.Is44kHz
+        makpal()
+        createicon()
+        initialise_windowtypes(wtypes)
+        Select Case My.Settings.Column
+            Case 1 : LightBlue.Checked = True
+            Case 2 : BlueWhiteItem.Checked = True
+            Case 3 : MultiItem.Checked = True
+            Case 4 : SelColourItem.Checked = True
+            Case Else : GrayItem.Checked = True
+        End Select
+        ablstate()
+        clrmas()
+        allowrecord = True
+        starttime = DateTime.UtcNow
+        lastmonitortime = starttime
+        AudioDevice.startsound()
+        Timer0.Start()
+    End Sub
+
     'form shown
     Private Sub Form1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         If (init = 0) Then
             Me.doinit()
             If My.Settings.above Then
-                Process.GetCurrentProcess.PriorityClass = ProcessPriorityClass.AboveNormal
+                Diagnostics.Process.GetCurrentProcess.PriorityClass = ProcessPriorityClass.AboveNormal
             End If
             Dim sb As Boolean
             ' ishash is cleared unless the check of the executable succeeds.
-            sb = crc.rcrc(My.Application.Info.AssemblyName & ".exe", ishash)
+            sb = CrcChecker.rcrc(My.Application.Info.AssemblyName & ".exe", ishash)
 
             If sb = False Then ishash = ""
         End If
@@ -1261,7 +1289,7 @@ ex2:
         filter.clear()
         Dim a As UShort
         Try
-            start = (Process.GetCurrentProcess.TotalProcessorTime)
+            start = (Diagnostics.Process.GetCurrentProcess.TotalProcessorTime)
         Catch
             Me.pctlabel.Visible = False
         End Try

@@ -12,7 +12,7 @@ Public Class Form2
         ListBox1.Items.Clear()
         ListBox2.Items.Clear()
         CheckBox1.Checked = My.Settings.above
-        If My.Settings.is44 Then
+        If My.Settings.Is44kHz Then
             is44 = True
             Rb44.Checked = True
         Else
@@ -27,7 +27,7 @@ Public Class Form2
         For x = 0 To iCount - 1
             stCard = WaveIn.Devices.Item(x)  ' Getting Information for Capture Devices (x)
             ' An unnamed device still gets an entry, so list position stays equal to the device
-            ' index stored in wid.
+            ' index stored in WaveInDevice.
             If stCard.Name = "" Then
                 ListBox1.Items.Add("?" & x.ToString)
             Else ListBox1.Items.Add(stCard.Name)
@@ -35,8 +35,8 @@ Public Class Form2
 
         Next
         ' A saved index past the end of the current device list falls back to device 0.
-        If My.Settings.wid < iCount Then
-            iCount = My.Settings.wid
+        If My.Settings.WaveInDevice < iCount Then
+            iCount = My.Settings.WaveInDevice
         Else
             iCount = 0
         End If
@@ -50,14 +50,14 @@ Public Class Form2
         For x = 0 To oCount - 1
             oCard = WaveOut.Devices.Item(x)  ' Getting Information for Playback Devices (x)
             ' Same placeholder as for input devices, so the list index matches the index stored in
-            ' wod.
+            ' WaveOutDevice.
             If oCard.Name = "" Then
                 ListBox2.Items.Add("?" & x.ToString)
             Else ListBox2.Items.Add(oCard.Name)
             End If
         Next
-        If My.Settings.wod < oCount Then
-            oCount = My.Settings.wod
+        If My.Settings.WaveOutDevice < oCount Then
+            oCount = My.Settings.WaveOutDevice
         Else
             oCount = 0
         End If
@@ -93,9 +93,9 @@ Public Class Form2
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         If init Then
             With My.Settings
-                .wod = ListBox2.SelectedIndex
-                .wid = ListBox1.SelectedIndex
-                .is44 = is44
+                .WaveOutDevice = ListBox2.SelectedIndex
+                .WaveInDevice = ListBox1.SelectedIndex
+                .Is44kHz = is44
                 .aspng = aspngcb.Checked
                 ' When L-R is chosen, isleft keeps its old value.
                 If Diffrb.Checked Then

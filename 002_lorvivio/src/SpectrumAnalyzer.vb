@@ -328,7 +328,7 @@ Module SpectrumAnalyzer
         Array.Clear(RealSpectrum, 512, 512)
         Array.Clear(ImagSpectrum, 512, 512)
         ' Masks apply in order: bins outside 40..450 or outside the displayed band, then the Form4
-        ' sub-band of 150 bins, then notches, then peak-only mode. Otherwise bins with mtff 0 are
+        ' sub-band of 150 bins, then notches, then peak-only mode. Otherwise bins with _ablCounters 0 are
         ' divided by 20, about -26 dB.
         For i = 0 To 511
             If (i < 40) Or (i > 450) Then
@@ -347,7 +347,7 @@ Module SpectrumAnalyzer
                     RealSpectrum(i) = 0.0 : ImagSpectrum(i) = 0.0
                 End If
             Else
-                If (Form1.mtff(i - stbin) = 0) Then
+                If (Form1._ablCounters(i - stbin) = 0) Then
                     RealSpectrum(i) /= 20.0
                     ImagSpectrum(i) /= 20.0
                 End If

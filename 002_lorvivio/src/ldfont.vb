@@ -3,7 +3,7 @@ Module ldfont
     ''' Fills ba with 91 font lines of six hex values each (546 Shorts) and returns "ok", or a
     ''' message starting with the file line number.
     ''' </summary>
-    Public Function LoadFont(ByVal sr As System.IO.StreamReader, ByRef ba() As Short) As String
+    Public Function LoadTable(ByVal sr As System.IO.StreamReader, ByRef ba() As Short) As String
         Dim i, nbr, nlin, le As Integer
         Dim n, m As String, po() As String, bp As Integer, st As String, j As Integer
         nlin = 0 : le = 0
