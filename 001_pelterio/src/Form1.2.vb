@@ -262,7 +262,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MDStripMenuItem_Click(sender As Object, e As EventArgs) Handles MDToolStripMenuItem.Click
-        If Not (Timer1.Enabled Or Timer2.Enabled) Then files.mmd5()
+        If Not (Timer1.Enabled Or Timer2.Enabled) Then files.ShowMd5Dialog()
 
     End Sub
 

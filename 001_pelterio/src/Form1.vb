@@ -387,14 +387,14 @@ Partial Public Class Form1
         If showfreq > 0 Then showfreq = showfreq - 1
         ' The spectrum, side panel and audio output are fed only when the filter reports decimated
         ' output.
-        ix = filter.dec()
+        ix = filter.DecodeBlock()
         If ix > 0 Then
-            filter.dec2(tbuff)
+            filter.DecodeSecondary(tbuff)
             SpectrumAnalyzer.docp(tbuff)
             dispcp()
 
-            If mutestat < 3 Then AudioIo.addtobuf(filter.op4)
-            SpectrumAnalyzer.addtobuf(filter.op8)
+            If mutestat < 3 Then AudioIo.addtobuf(filter.OutputBytes)
+            SpectrumAnalyzer.addtobuf(filter.OutputFloats)
 
             ' pcix cycles 0 to 15, so the CPU label updates on every 16th block.
             pcix = pcix + 1
@@ -1074,7 +1074,7 @@ Partial Public Class Form1
                     j = 0
 
                 Else
-                    If filter.nl Then y1 = y1 * 1.2
+                    If filter.NonLinear Then y1 = y1 * 1.2
 
                     ' 320 maps 0.8 to 256, so anything from about 0.79 up saturates.
                     j = (y1 * 320)
@@ -1423,6 +1423,35 @@ Partial Public Class Form1
         End Try
 
 
+    End Sub
+
+    ''' <summary>
+    ''' One-time start, from Form1_Shown: paint handlers, palette, menus from the saved settings, zoom
+    ''' and speed, sound devices, then Timer0 for the startup step that checks them.
+    ''' </summary>
+    Private Sub doinit()
+        init = 1
+        AddHandler PictureBox1.Paint, AddressOf Me.pictureBox1Paint
+        AddHandler PictureBox2.Paint, AddressOf Me.pictureBox2Paint
+        AddHandler PictureBox3.Paint, AddressOf Me.pictureBox3Paint
+        makpal()
+        createicon()
+        initialise_windowtypes(wtypes)
+        Select Case My.Settings.Column
+            Case 1 : LightBlue.Checked = True
+            Case 2 : BlueWhiteItem.Checked = True
+            Case 3 : MultiItem.Checked = True
+            Case 4 : SelColourItem.Checked = True
+            Case Else : GrayItem.Checked = True
+        End Select
+        ablstate()
+        clrmas()
+        ssetinit()
+        allowrecord = True
+        starttime = DateTime.UtcNow
+        lastmonitortime = starttime
+        AudioIo.startsound()
+        Timer0.Start()
     End Sub
 
     Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
@@ -2092,7 +2121,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Nlimit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Nlimit.Click
-        filter.nl = Nlimit.Checked
+        filter.NonLinear = Nlimit.Checked
     End Sub
 
 

@@ -156,10 +156,10 @@ Module filter
         Return 1
     End Function
     Dim ia2(4095) As Single
-    Public Function DecodeSecondary() As Integer
+    Public Function DecodeSecondary(Optional ByVal tb As Single() = Nothing) As Integer
         Dim inr As Integer
         ' Reads the half DecodeBlock just wrote, so call this after it; 16 samples of history come
-        ' from the other half.
+        ' from the other half. When tb is given, it receives all 1024 filtered samples.
         inr = sect
         Dim op8n As Integer = 0
         Static ff2 As Boolean
@@ -181,6 +181,7 @@ Module filter
                 sum += wsfirCoef2756(y) * ia2(idx)
                 idx += 1
             Next
+            If tb IsNot Nothing Then tb(x) = sum
 
             ' ff2 flips every output and keeps its state, so OutputFloats gets every second value,
             ' 512 per call.

@@ -227,12 +227,12 @@ Namespace My
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("THE QUICK BROWN FOX.")>  _
-        Public Property Message() As String
+        Public Property msg() As String
             Get
-                Return CType(Me("Message"),String)
+                Return CType(Me("msg"),String)
             End Get
             Set
-                Me("Message") = value
+                Me("msg") = value
             End Set
         End Property
     End Class
