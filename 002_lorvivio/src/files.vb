@@ -132,13 +132,13 @@ Module files
     End Function
     ''' <summary>
     ''' Sizes assume every write was 8192 bytes and that lstat equals the write count. For 100
-    ''' writes, the data size is 819200 and the field at offset 4 is 819238, each stored low byte
+    ''' writes, the data size is 819200 and the field at offset 4 is 819236, each stored low byte
     ''' first.
     ''' </summary>
     Friend Sub closewr()
         Dim w As Integer = 0
         Dim t As Long, ba() As Byte = New Byte(3) {}, st As Integer
-        t = 38 + (lstat * 8192)
+        t = 36 + (lstat * 8192)
         fst.Seek(4, System.IO.SeekOrigin.Begin)
         st = Int(t / 16777216) : ba(3) = CByte(st) : t -= st * 16777216
         st = Int(t / 65536L) : ba(2) = CByte(st) : t -= st * 65536
