@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' The rules the jobs rest on, through lorvivio's own modules.
 ''' </summary>
-<TestFixture> Public Class Rules
+<TestFixture> Partial Public Class Rules
     <Test> Public Sub WavReaderTakesOnly16BitMonoAtTheSetRate()
         Ui.Run(Sub()
                    Form1.mysetis44 = True
@@ -104,20 +104,6 @@ Imports System.IO
                    Directory.Delete("recordings", True)
                    Assert.AreEqual("no directory", files.openwr(True))
                End Sub)
-    End Sub
-
-    <Test> Public Sub FontTableTakes91LinesOfSixHexValuesAndNamesTheLineOfAFault()
-        Dim good As New List(Of String) From {"; a comment", "// another"}
-        good.AddRange(Enumerable.Repeat("    0x03, 0x88, 0x88, 0x88, 0x00, 0x00 ; dash", 91))
-        Dim table(576) As Short
-        Assert.AreEqual("ok", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, good)))), table))
-        Assert.AreEqual({3S, 136S}, {table(540), table(541)})
-        Dim bad As New List(Of String)(good)
-        bad(12) = "    0x03, 0x188, 0x88, 0x88, 0x00, 0x00"
-        Assert.AreEqual("13) bad value", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, bad)))), table))
-        bad(12) = "    0x03, 0xZZ, 0x88, 0x88, 0x00, 0x00"
-        StringAssert.StartsWith("13) error: ", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, bad)))), table))
-        Assert.AreEqual("Error: missing line(s)", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, good.Take(50))))), table))
     End Sub
 
     <Test> Public Sub Crc32OfAFileAndOfAMissingOne()
