@@ -53,6 +53,32 @@ Partial Public Class Jobs
                End Sub)
     End Sub
 
+    <Test> Public Sub DisplayControlsSetGainBaseAblInversionAndBand()
+        Ui.Run(Sub()
+                   Dim f As Form1 = Started()
+                   f.TrackBar2.Value = 20
+                   Assert.AreEqual(1 / 5, filter.dgain, 0.0001)
+                   Raise(f.AttCB, "OnClick")
+                   Assert.AreEqual(5, filter.dgain, 0.0001)
+                   Raise(f.AttCB, "OnClick")
+                   f.TrackBar2.Value = 12
+                   f.TrackBar1.Value = 40
+                   Assert.AreEqual(40, f.dbase)
+                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
+                   Assert.AreEqual("ABL", f.Label2.Text)
+                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
+                   Assert.AreEqual(40, f.TrackBar1.Value)
+                   f.TrackBar1.Value = 16
+                   Raise(f.InvLabel, "OnClick")
+                   Assert.AreEqual("Inv ", f.InvLabel.Text)
+                   Raise(f.InvLabel, "OnClick")
+                   Assert.AreEqual("Norm", f.InvLabel.Text)
+                   f.setmpos(60)
+                   Assert.AreEqual(90, f.dstbin)
+                   f.setmpos(50)
+               End Sub)
+    End Sub
+
     <Test> Public Sub SettingMenuTogglesItsItemsAndShowsMoreAsSettingsGrow()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()

@@ -36,25 +36,9 @@ Imports System.IO
                End Sub)
     End Sub
 
-    <Test> Public Sub DisplayControlsSetGainBaseInversionMuteShiftAndBand()
+    <Test> Public Sub AudioLabelMutesAndTheWheelShiftsTheView()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
-                   f.TrackBar2.Value = 20
-                   Assert.AreEqual(1 / 5, filter.dgain, 0.0001)
-                   Raise(f.AttCB, "OnClick")
-                   Assert.AreEqual(5, filter.dgain, 0.0001)
-                   Raise(f.AttCB, "OnClick")
-                   f.TrackBar2.Value = 12
-                   f.TrackBar1.Value = 40
-                   Assert.AreEqual(40, f.dbase)
-                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
-                   Assert.AreEqual("ABL", f.Label2.Text)
-                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
-                   Assert.AreEqual(40, f.TrackBar1.Value)
-                   f.TrackBar1.Value = 16
-                   Raise(f.InvLabel, "OnClick")
-                   Assert.AreEqual("Inv ", f.InvLabel.Text)
-                   Raise(f.InvLabel, "OnClick")
                    Raise(f.MuteLabel, "OnMouseClick", 1)
                    Assert.AreEqual("Mute", f.MuteLabel.Text)
                    Raise(f.MuteLabel, "OnMouseClick", f.MuteLabel.Width - 1)
@@ -63,11 +47,9 @@ Imports System.IO
                    Raise(f.PictureBox1, "OnMouseEnter")
                    Raise(f.PictureBox1, "OnMouseWheel", delta:=120)
                    Assert.AreEqual(st - SystemInformation.MouseWheelScrollLines, SpectrumAnalyzer.stbin)
-                   Raise(f.PictureBox1, "OnMouseWheel", delta:=-120)
-                   Assert.AreEqual(st, SpectrumAnalyzer.stbin)
-                   f.setmpos(60)
-                   Assert.AreEqual(90, f.dstbin)
-                   f.setmpos(50)
+                   Raise(f.PictureBox1, "OnMouseWheel", delta:=120 * 200)
+                   Assert.AreEqual(55, SpectrumAnalyzer.stbin)
+                   SpectrumAnalyzer.stbin = st
                End Sub)
     End Sub
 

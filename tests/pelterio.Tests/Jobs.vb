@@ -97,21 +97,9 @@ Imports System.IO
                End Sub)
     End Sub
 
-    <Test> Public Sub DisplayControlsSetGainBaseInversionMuteShiftAndBand()
+    <Test> Public Sub AudioLabelMutesAndTheWheelShiftsTheViewInsideTheZoomRange()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
-                   f.TrackBar2.Value = 20
-                   Assert.AreEqual(1 / 5, filter.dgain, 0.0001)
-                   f.TrackBar2.Value = 12
-                   f.TrackBar1.Value = 40
-                   Assert.AreEqual(40, f.dbase)
-                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
-                   Assert.AreEqual("ABL", f.Label2.Text)
-                   Pick(f.SettingToolStripMenuItem, f.ABLToolStripMenuItem1)
-                   f.TrackBar1.Value = 16
-                   Raise(f.InvLabel, "OnClick")
-                   Assert.AreEqual("Inv ", f.InvLabel.Text)
-                   Raise(f.InvLabel, "OnClick")
                    Raise(f.MuteLabel, "OnMouseClick", 1)
                    Assert.AreEqual("Audio", f.MuteLabel.Text)
                    Raise(f.MuteLabel, "OnMouseClick", 1)
@@ -122,9 +110,6 @@ Imports System.IO
                    Raise(f.PictureBox1, "OnMouseWheel", delta:=-120)
                    Assert.AreEqual(sother.binlo + SystemInformation.MouseWheelScrollLines, SpectrumAnalyzer.stbin)
                    SpectrumAnalyzer.stbin = 140
-                   f.setmpos(60)
-                   Assert.AreEqual(90, f.dstbin)
-                   f.setmpos(50)
                End Sub)
     End Sub
 
