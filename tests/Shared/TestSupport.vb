@@ -202,11 +202,12 @@ Friend Module Wav
     End Function
 
     ''' <summary>
-    ''' The row of the brightest pixel (alpha times colour) in the newest waterfall column.
+    ''' The row of the brightest pixel (alpha times colour) in the newest column of a scrolling image
+    ''' (the waterfall or the overview panel), whose next column to write is columnX.
     ''' </summary>
     Friend Function BrightestRow(ByVal waterfall As Drawing.Bitmap, ByVal columnX As Integer) As Integer
-        Dim col As Integer = (columnX + 599) Mod 600, best As Integer = -1, most As Integer = 0
-        For y As Integer = 0 To 299
+        Dim col As Integer = (columnX + waterfall.Width - 1) Mod waterfall.Width, best As Integer = -1, most As Integer = 0
+        For y As Integer = 0 To waterfall.Height - 1
             Dim c As Drawing.Color = waterfall.GetPixel(col, y)
             If c.A * (CInt(c.R) + c.G + c.B) > most Then most = c.A * (CInt(c.R) + c.G + c.B) : best = y
         Next

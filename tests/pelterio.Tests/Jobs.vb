@@ -11,19 +11,6 @@ Imports System.IO
         Return 299 - (hz / sother.binsz - SpectrumAnalyzer.stbin)
     End Function
 
-    ''' <summary>
-    ''' Row of the brightest pixel in the overview panel's newest column.
-    ''' </summary>
-    Private Shared Function OverviewRow(ByVal f As Form1) As Integer
-        Dim x As Integer = CInt(GetType(Form1).GetField("xpcp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-        Dim best As Integer = -1, most As Integer = 0
-        For y As Integer = 0 To 109
-            Dim c As Drawing.Color = f._panel3Bitmap.GetPixel((x + 109) Mod 110, y)
-            If c.A * (CInt(c.R) + c.G + c.B) > most Then most = c.A * (CInt(c.R) + c.G + c.B) : best = y
-        Next
-        Return best
-    End Function
-
     <Test> Public Sub StartsWithTheDevicesOpenZoom5AndBothSourcesEnabled()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
@@ -44,7 +31,8 @@ Imports System.IO
                    Assert.IsFalse(f.Timer1.Enabled)
                    Assert.AreEqual(RowOf(1500), BrightestRow(f._spectrumBitmap, f._columnX), 1.5)
                    ' The overview has 21.533 Hz a row from 14 rows up, bottom first.
-                   Assert.AreEqual(109 - (1500 / 21.533203125 - 14), OverviewRow(f), 1.5)
+                   Dim xpcp As Object = GetType(Form1).GetField("xpcp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                   Assert.AreEqual(109 - (1500 / 21.533203125 - 14), BrightestRow(f._panel3Bitmap, CInt(xpcp)), 1.5)
                    Dim played() As Short = Samples(AudioOut, before - 44)
                    Assert.Greater(played.Length, 11025)
                    Assert.Greater(Level(played, 11025, 1500), 10 * Level(played, 11025, 1000))
