@@ -13,8 +13,13 @@ Friend Module Ui
     ''' Caption and text of the last message box that MessageAnswer closed, as "caption: text".
     ''' </summary>
     Friend Message As String = ""
+    ''' <summary>
+    ''' How long a test body may run before the modal dialogs it waits on are cancelled and it fails.
+    ''' </summary>
+    Private Const BodySeconds As Integer = 120
 
     Friend Sub Run(ByVal body As Action)
+        Dim name As String = NUnit.Framework.TestContext.CurrentContext.Test.FullName
         SyncLock work
             If worker Is Nothing Then
                 worker = New Thread(Sub()
@@ -34,6 +39,19 @@ Friend Module Ui
         Dim failure As Exception = Nothing
         Using done As New ManualResetEventSlim
             work.Add(Sub()
+                         ' Past the time, this timer (which ticks inside any modal loop) cancels each modal
+                         ' dialog still open, every second until the body ends.
+                         Dim late As String = Nothing
+                         Dim limit As New System.Windows.Forms.Timer With {.Interval = BodySeconds * 1000}
+                         AddHandler limit.Tick, Sub()
+                                                    limit.Interval = 1000
+                                                    late &= ""
+                                                    For Each d As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Modal).ToArray()
+                                                        late &= " """ & d.Text & """"
+                                                        d.DialogResult = DialogResult.Cancel
+                                                    Next
+                                                End Sub
+                         limit.Start()
                          Try
                              Message = ""
                              ' A fresh NUnit context for each body, so no assertion is counted in another test.
@@ -43,6 +61,8 @@ Friend Module Ui
                          Catch ex As Exception
                              failure = ex
                          End Try
+                         limit.Dispose()
+                         If late IsNot Nothing Then failure = New AssertionException(name & " still ran after " & BodySeconds & " s; dialogs cancelled:" & late)
                          For Each t As System.Windows.Forms.Timer In answerers
                              t.Dispose()
                          Next
@@ -104,7 +124,8 @@ Friend Module Ui
         Return Sub(f)
                    Dim text As Object = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                    Message = f.Text & ": " & CStr(text)
-                   f.Close()
+                   ' Its OK button, as a user presses it: Mono ignores Close while another modal form is the active one.
+                   AllControls(f).OfType(Of Button)().First().PerformClick()
                End Sub
     End Function
 
