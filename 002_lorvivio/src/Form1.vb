@@ -1261,6 +1261,7 @@ ex2:
         End Select
         ablstate()
         clrmas()
+        speedlabel.Text = speedtxt(SpectrumAnalyzer.wide)
         allowrecord = True
         starttime = DateTime.UtcNow
         lastmonitortime = starttime

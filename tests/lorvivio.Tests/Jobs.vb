@@ -67,6 +67,7 @@ Imports System.IO
     <Test> Public Sub SlowAndFastModesWithTheirSpeedSteps()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
+                   Assert.AreEqual("-  x4  +", f.speedlabel.Text)
                    Raise(f.WidthLabel, "OnClick")
                    Assert.AreEqual("Slow", f.WidthLabel.Text)
                    Assert.IsTrue(SpectrumAnalyzer.SlowMode)
