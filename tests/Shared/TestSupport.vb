@@ -261,6 +261,13 @@ Friend Module Program
     End Function
 
     ''' <summary>
+    ''' Whether the whole control lies inside the form's client area, where a user can click it.
+    ''' </summary>
+    Friend Function Inside(ByVal f As Form, ByVal c As Control) As Boolean
+        Return f.ClientRectangle.Contains(f.RectangleToClient(c.RectangleToScreen(c.ClientRectangle)))
+    End Function
+
+    ''' <summary>
     ''' Plays a .wav through the .wav button, answering the file dialog and then any further
     ''' dialogs with more, and waits until playing has ended.
     ''' </summary>

@@ -16,6 +16,7 @@ Imports System.IO
                    Dim f As Form1 = Started()
                    Dim hash As String = ""
                    Assert.IsTrue(f.Visible And f.rdwavButton.Enabled And f.rdLineButton.Enabled)
+                   Assert.IsTrue(Inside(f, f.rdwavButton) And Inside(f, f.rdLineButton) And Inside(f, f.StopButton))
                    Assert.AreEqual(0, AudioDevice.geterr())
                    Assert.IsTrue(CrcChecker.rcrc("lorvivio.exe", hash))
                    Assert.AreEqual(hash, f.ishash)

@@ -16,6 +16,7 @@ Imports System.IO
                    Dim f As Form1 = Started()
                    Dim hash As String = ""
                    Assert.IsTrue(f.Visible And f.rdwavButton.Enabled And f.rdLineButton.Enabled)
+                   Assert.IsTrue(Inside(f, f.rdwavButton) And Inside(f, f.rdLineButton) And Inside(f, f.StopButton))
                    Assert.AreEqual(0, AudioIo.geterr())
                    Assert.AreEqual({"200mS", "25mS"}, {f.dlyLAB.Text, f.spdLabel.Text})
                    Assert.IsTrue(CrcChecker.rcrc("pelterio.exe", hash))
