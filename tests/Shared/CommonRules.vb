@@ -18,4 +18,31 @@ Partial Public Class Rules
         Assert.AreEqual("Error: missing line(s)", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, good.Take(50))))), table))
     End Sub
 
+    ''' <summary>
+    ''' A new user's settings (new settings folders, read by a new instance), saved without being set and
+    ''' read back: a String setting keeps its default.
+    ''' </summary>
+    <Test> Public Sub SavingKeepsAStringSettingThatStillHoldsItsDefault()
+        Dim folders As String() = {"XDG_CONFIG_HOME", "XDG_DATA_HOME"}
+        Dim kept As String() = folders.Select(Function(v) Environment.GetEnvironmentVariable(v)).ToArray()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        For Each v As String In folders
+            Environment.SetEnvironmentVariable(v, folder)
+        Next
+        Try
+            Dim first As New My.MySettings()
+            Assert.AreEqual("150", first.coltim)
+            first.Save()
+            Assert.AreEqual("150", New My.MySettings().coltim)
+        Finally
+            For k As Integer = 0 To folders.Length - 1
+                Environment.SetEnvironmentVariable(folders(k), kept(k))
+            Next
+            ' Mono's settings provider keeps the folders of the instance that last read its settings:
+            ' one more read takes it back to the restored ones.
+            Dim reread As String = New My.MySettings().coltim
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class
