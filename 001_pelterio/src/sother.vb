@@ -121,7 +121,7 @@ Module sother
             canrerun = False
         End If
         a_mycnt = 0
-        Array.Clear(a_mags, 0, 300)
+        Array.Clear(a_mags, 0, 301)
         runcnt = 0
     End Sub
     ''' <summary>
@@ -249,7 +249,7 @@ Module sother
         If a_mycnt >= sf_slowcnt Then
             ' A clone is queued because a_mags is cleared and reused for the next frame.
             SpectrumAnalyzer.magr.Enqueue(CType(a_mags.Clone, Single()))
-            Array.Clear(a_mags, 0, 300)
+            Array.Clear(a_mags, 0, 301)
             a_mycnt = 0
         End If
     End Sub

@@ -59,7 +59,7 @@ Module SpectrumAnalyzer
         If slowd > SlowFrameCount Then
             ' Clone so the queued row is not emptied by the clear that follows.
             magr.Enqueue(slowbuf.Clone)
-            Array.Clear(slowbuf, 0, 300)
+            Array.Clear(slowbuf, 0, 301)
             slowd = 0
         End If
     End Sub

@@ -25,7 +25,7 @@ Module sother
         Next
         havetab = True
         dlpt = 0
-        System.Array.Clear(dly, 0, N - 1)
+        System.Array.Clear(dly, 0, N)
         Ready = False
     End Sub
     Public Sub Process(ByVal insamp() As Single, ByVal st As Integer, ByVal ed As Integer)

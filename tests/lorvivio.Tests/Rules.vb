@@ -36,7 +36,7 @@ Imports System.IO
     ''' Feeds a .wav through wavrd, filter and SpectrumAnalyzer as Form1's playing does, and returns
     ''' the peak bin of each waterfall row.
     ''' </summary>
-    Private Shared Function PeakBins(ByVal file As String) As List(Of Integer)
+    Private Shared Function PeakBins(ByVal file As String, Optional ByVal tops As List(Of Single) = Nothing) As List(Of Integer)
         Form1.mysetis44 = True
         Dim r As New wavrd(file)
         Assert.AreEqual("", r.OpenFile())
@@ -59,6 +59,7 @@ Imports System.IO
         Dim peaks As New List(Of Integer)
         For Each row As Single() In SpectrumAnalyzer.magr
             peaks.Add(SpectrumAnalyzer.stbin + Array.IndexOf(row, row.Max()))
+            If tops IsNot Nothing Then tops.Add(row(300))
         Next
         SpectrumAnalyzer.magr.Clear()
         Return peaks
@@ -74,7 +75,11 @@ Imports System.IO
                    SpectrumAnalyzer.SlowMode = True
                    sother.inits()
                    Dim slow As List(Of Integer) = PeakBins(file)
+                   ' In slow mode too the top bin, stbin + 300, starts each row afresh like the others.
+                   Dim tops As New List(Of Single)
+                   PeakBins(Write("tone-top.wav", 44100, Tone(44100, 2, 440 * 5512.5 / 1024)), tops)
                    SpectrumAnalyzer.SlowMode = False
+                   Assert.That(tops.Skip(tops.Count \ 2), NUnit.Framework.Is.All.InRange(0.1, 1.25))
                    Assert.Greater(slow.Count, 10)
                    Assert.That(slow.Skip(5), NUnit.Framework.Is.All.InRange(278, 279))
                End Sub)

@@ -25,7 +25,7 @@ Imports System.IO
     ''' Feeds a .wav through wavrd, filter and SpectrumAnalyzer as Form1.do_stuff does at zoom 5, and
     ''' returns the peak bin of each waterfall row and of each overview frame.
     ''' </summary>
-    Private Shared Sub Peaks(ByVal file As String, ByVal rows As List(Of Integer), ByVal overview As List(Of Integer))
+    Private Shared Sub Peaks(ByVal file As String, ByVal rows As List(Of Integer), ByVal overview As List(Of Integer), Optional ByVal tops As List(Of Single) = Nothing)
         sother.ZoomLevel = 5
         sother.Speed = 2
         sother.inits(True)
@@ -52,6 +52,7 @@ Imports System.IO
         r.close()
         For Each row As Single() In SpectrumAnalyzer.magr
             rows.Add(SpectrumAnalyzer.stbin + Array.IndexOf(row, row.Max()))
+            If tops IsNot Nothing Then tops.Add(row(300))
         Next
         For Each frame As Single() In SpectrumAnalyzer.magcp
             overview.Add(14 + Array.IndexOf(frame, frame.Max()))
@@ -71,6 +72,10 @@ Imports System.IO
                        Assert.Greater(overview.Count, 30, rate.ToString)
                        Assert.That(overview.Skip(4), NUnit.Framework.Is.All.InRange(69, 70), rate.ToString)
                    Next
+                   ' The top bin, stbin + 300, starts each row afresh like the others.
+                   Dim tops As New List(Of Single)
+                   Peaks(Write("tone-top.wav", 44100, Tone(44100, 2, 440 * sother.binsz)), New List(Of Integer), New List(Of Integer), tops)
+                   Assert.That(tops.Skip(tops.Count \ 2), NUnit.Framework.Is.All.InRange(0.1, 1.25))
                End Sub)
     End Sub
 
