@@ -47,27 +47,38 @@ Public Class wavrd
     End Sub
 
     ''' <summary>
-    ''' Runs on a thread-pool thread when BeginRead finishes. The slot is counted before EndRead
-    ''' returns, and any read shorter than the request marks end of file.
+    ''' Runs on a thread-pool thread when BeginRead finishes. The slot is counted once EndRead has
+    ''' returned, and only when the read brought data; any read shorter than the request marks end
+    ''' of file. compl is set last, so the next read never starts into the slot just filled.
     ''' </summary>
     Friend Sub whandlermethod(ByVal iar As System.IAsyncResult)
         Dim stx As Integer = System.Convert.ToInt32(iar.AsyncState)
         Dim rr As Integer
         Dim cx As System.IAsyncResult
         rstat = CType(iar.AsyncState, Integer)
-        compl = iar.IsCompleted
-        If Not compl Then _errorCode = 1
-        wipt = wipt + 1 : wipt = wipt And 7
-        _pendingCount += 1
 
         cx = iar
         rstat = CType(cx.AsyncState, Integer)
-        rr = _stream.EndRead(iar)
+        Try
+            rr = _stream.EndRead(iar)
+        Catch ex As ObjectDisposedException
+            ' close ran while this read was pending.
+            Exit Sub
+        End Try
+        ' What the read did not fill is cleared, so a short last block ends in silence, not in
+        ' samples of an earlier pass through the ring.
+        Array.Clear(ldat, wipt * 8192 + rr, 8192 - rr)
+        If rr > 0 Then
+            wipt = wipt + 1 : wipt = wipt And 7
+            Threading.Interlocked.Increment(_pendingCount)
+        End If
         If is11025 Then
             If (rr <> 2048) Then weof = True
         Else
             If rr <> 8192 Then weof = True
         End If
+        compl = iar.IsCompleted
+        If Not compl Then _errorCode = 1
     End Sub
 
     Friend Function ReadSample() As Integer
@@ -94,7 +105,7 @@ Public Class wavrd
                 If ibuff(i / 2) > 30000 Then orang = 5
             Next
         End If
-        _pendingCount -= 1
+        Threading.Interlocked.Decrement(_pendingCount)
         wopt = wopt + 1 : wopt = wopt And 7
         ' After the loop i equals rr, so a filled block returns 8192 or 2048.
         Return i
@@ -196,14 +207,15 @@ Public Class wavrd
             fra = CStr(by(36)) & " " & CStr(by(37)) & " " & CStr(by(38)) & " " & CStr(by(39))
             chunksize = by(43) * 16777216 + by(42) * 65536 + by(41) * 256 + by(40)  'length of chunk
             ichunk = Chr(by(36)) & Chr(by(37)) & Chr(by(38)) & Chr(by(39))
-            ' Checks at most 5 chunk headers, skipping each body by its size. loc keeps the
-            ' position just after the "data" header, where the samples start.
+            ' Checks at most 5 chunk headers, skipping each body by its size and the pad byte
+            ' that follows an odd one. loc keeps the position just after the "data" header, where
+            ' the samples start.
             For i As Int32 = 0 To 4 'chunk must be within 4
                 loc = _stream.Position 'seek loc
                 If ichunk = "data" Then _errorCode = 0 : Return ""
 
                 Try
-                    _stream.Seek(chunksize, SeekOrigin.Current)
+                    _stream.Seek(chunksize + (chunksize And 1), SeekOrigin.Current)
                     rr = _stream.Read(by, 0, 8) 'read up to "data" length
                 Catch ex As Exception
                     _errorCode = 1 : Return "error read ext"

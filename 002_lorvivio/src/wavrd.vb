@@ -40,21 +40,33 @@ Public Class wavrd
     Friend Sub whandlermethod(ByVal iar As IAsyncResult)
         Dim result = Convert.ToInt32(iar.AsyncState)
         rstat = CType(iar.AsyncState, Int32)
-        compl = iar.IsCompleted
-        If Not compl Then ErrorFlag = 1
-        ' The write index moves on before EndRead; masking with 7 keeps it in 0 to 7.
-        wipt = wipt + 1
-        wipt = wipt And 7
-        QueuedBlocks = QueuedBlocks + 1
         ' Next, we call EndRead to get back the result of
         ' the read, passing the IAsyncResult instance.
         Dim gar As IAsyncResult = iar
         rstat = CType(gar.AsyncState, Int32)
-        Dim bts As Int32 = fst.EndRead(iar)
+        Dim bts As Int32
+        Try
+            bts = fst.EndRead(iar)
+        Catch exp As ObjectDisposedException
+            ' close ran while this read was pending.
+            Exit Sub
+        End Try
+        ' What the read did not fill is cleared, so a short last block ends in silence, not in
+        ' samples of an earlier pass through the ring.
+        Array.Clear(ldat, wipt * 8192 + bts, 8192 - bts)
+        ' The write index moves on once the slot holds data; masking with 7 keeps it in 0 to 7.
+        If bts > 0 Then
+            wipt = wipt + 1
+            wipt = wipt And 7
+            Threading.Interlocked.Increment(QueuedBlocks)
+        End If
         ' A short read means the file ended, so the timer stops issuing reads.
         If bts <> 8192 Then
             weof = True
         End If
+        ' Set last, so the next read never starts into the slot just filled.
+        compl = iar.IsCompleted
+        If Not compl Then ErrorFlag = 1
     End Sub
     Friend Function ReadSamples() As Int32
         Dim i2 As Int32 = 8192
@@ -73,7 +85,7 @@ Public Class wavrd
             If ibuff((j / 2)) > 30000 Then orang = 5
             cnt += 1
         Next
-        QueuedBlocks = QueuedBlocks - 1
+        Threading.Interlocked.Decrement(QueuedBlocks)
         wopt = wopt + 1
         wopt = wopt And 7
         Return (retval)
@@ -190,7 +202,7 @@ Public Class wavrd
                     Return ""
                 End If
                 Try
-                    fst.Seek(chunksize, SeekOrigin.Current)
+                    fst.Seek(chunksize + (chunksize And 1), SeekOrigin.Current) ' an odd-sized chunk has a pad byte
                     bytesred = fst.Read(bufh, 0, 8)
                 Catch exps As Exception
                     ErrorFlag = 1

@@ -18,6 +18,28 @@ Partial Public Class Rules
         Assert.AreEqual("Error: missing line(s)", ldfont.LoadTable(New StreamReader(New MemoryStream(Text.Encoding.ASCII.GetBytes(String.Join(vbLf, good.Take(50))))), table))
     End Sub
 
+    <Test> Public Sub WavReaderEndsWithTheLastSampleOfTheFile()
+        Ui.Run(Sub()
+                   Form1.mysetis44 = True
+                   ' A last block shorter than 8192 bytes, or an empty last read, brings no samples of an
+                   ' earlier pass through the 8-slot ring: a block of 4096 ends in silence.
+                   For Each length As Integer In {9 * 4096, 9 * 4096 + 50}
+                       Dim r As New wavrd(Write("level" & length & ".wav", 44100, Enumerable.Repeat(1000S, length).ToArray()))
+                       Assert.AreEqual("", r.OpenFile())
+                       r.rdahead()
+                       Dim got As New List(Of Short), n As Integer
+                       Do
+                           n = ReadBlock(r)
+                           If n = 0 Then Application.DoEvents()
+                           If n > 0 Then got.AddRange(r.ibuff)
+                       Loop Until n = -1
+                       r.close()
+                       Assert.AreEqual(CInt(Math.Ceiling(length / 4096)) * 4096, got.Count, length.ToString)
+                       Assert.AreEqual(length, got.Where(Function(v) v = 1000).Count, length.ToString)
+                   Next
+               End Sub)
+    End Sub
+
     ''' <summary>
     ''' A new user's settings (new settings folders, read by a new instance), saved without being set and
     ''' read back: a String setting keeps its default.

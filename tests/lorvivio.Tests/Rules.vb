@@ -4,6 +4,10 @@ Imports System.IO
 ''' The rules the jobs rest on, through lorvivio's own modules.
 ''' </summary>
 <TestFixture> Partial Public Class Rules
+    Private Shared Function ReadBlock(ByVal r As wavrd) As Integer
+        Return r.ReadSamples()
+    End Function
+
     <Test> Public Sub WavReaderTakesOnly16BitMonoAtTheSetRate()
         Ui.Run(Sub()
                    Form1.mysetis44 = True

@@ -4,6 +4,10 @@ Imports System.IO
 ''' The rules pelterio's jobs rest on, through its own modules.
 ''' </summary>
 <TestFixture> Partial Public Class Rules
+    Private Shared Function ReadBlock(ByVal r As wavrd) As Integer
+        Return r.ReadSample()
+    End Function
+
     <Test> Public Sub WavReaderTakes16BitMonoAt44100Or11025Only()
         Ui.Run(Sub()
                    Dim cases As New Dictionary(Of String, String) From {
