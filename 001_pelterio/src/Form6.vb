@@ -373,6 +373,7 @@ Public Class Form6
                 fltOut = fltOut + (fltPrevIn * 0.12546615048398183 + fltPrevOut * 0.7490960131005088)
                 fltPrevIn = R
                 fltPrevOut = fltOut
+                R = fltOut
             End If
             If loudness * R > max Then max = loudness * R  ' keep track of maximum samples
             ' Clamped at ±32600, inside the Short range, so CShort never overflows.

@@ -180,6 +180,8 @@ Partial Public Class Jobs
                    Assert.AreEqual(6 * (3 * 4961 + 6615), s.Length)
                    StringAssert.StartsWith("File Saved: " & s.Length & " samples", Message)
                    Assert.Greater(Level(s, 44100, 1700), 10 * Level(s, 44100, 1800))
+                   ' At 44100 the written tones pass a low-pass filter (gain 0.78 at 1600 and 1700 Hz) below full loudness.
+                   Assert.That(s.Max(), NUnit.Framework.Is.InRange(20000, 25000))
                    Assert.AreEqual("------", My.Settings.msg)
                End Sub)
     End Sub
