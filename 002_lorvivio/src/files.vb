@@ -88,7 +88,7 @@ Module files
                 Return "no directory"
             End If
             fi = New System.IO.FileInfo("recordings\" + st)
-            fst = fi.OpenWrite()
+            fst = fi.Create()
             Dim ba() As Byte
             If i44 Then
                 ba = Header44
@@ -108,8 +108,9 @@ Module files
         Dim myp As Integer
         myp = Convert.ToInt32(iar.AsyncState)
         rstat = CInt(iar.AsyncState)
-        compl = iar.IsCompleted
         fst.EndWrite(iar)
+        ' Set once the write has ended, so neither the next write nor closewr overlaps it.
+        compl = iar.IsCompleted
     End Sub
     ''' <summary>
     ''' Only one write may be pending. A block offered while one is in flight is refused, and the
@@ -127,6 +128,8 @@ Module files
             stat += 1
         Catch exc As Exception
             [async] = Nothing
+            compl = True
+            Return "write error"
         End Try
         Return ""
     End Function
@@ -138,6 +141,9 @@ Module files
     Friend Sub closewr()
         Dim w As Integer = 0
         Dim t As Long, ba() As Byte = New Byte(3) {}, st As Integer
+        Do Until compl ' the last write may still be pending
+            Threading.Thread.Sleep(1)
+        Loop
         t = 36 + (lstat * 8192)
         fst.Seek(4, System.IO.SeekOrigin.Begin)
         st = Int(t / 16777216) : ba(3) = CByte(st) : t -= st * 16777216
