@@ -34,13 +34,14 @@ Public Class Form2
             End If
 
         Next
-        ' A saved index past the end of the current device list falls back to device 0.
+        ' A saved index past the end of the current device list falls back to device 0; an empty
+        ' list keeps no selection.
         If My.Settings.WaveInDevice < iCount Then
             iCount = My.Settings.WaveInDevice
         Else
             iCount = 0
         End If
-        ListBox1.SelectedIndex = iCount
+        If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = iCount
 
 
         Dim oCount As Short
@@ -61,7 +62,7 @@ Public Class Form2
         Else
             oCount = 0
         End If
-        ListBox2.SelectedIndex = oCount
+        If ListBox2.Items.Count > 0 Then ListBox2.SelectedIndex = oCount
 
         If My.Settings.isdiff Then
             Diffrb.Checked = True
