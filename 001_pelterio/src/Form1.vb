@@ -585,10 +585,11 @@ Partial Public Class Form1
                 pal(i) = Color.FromArgb(i, colr)
 
             Next i
-            pf.Dispose()
             getpal = True
         Catch ex As Exception
             getpal = False
+        Finally
+            If pf IsNot Nothing Then pf.Dispose()
         End Try
 
 
@@ -620,6 +621,8 @@ Partial Public Class Form1
             Me.Icon = myIcon
         Catch ex As Exception
             estr = estr & "No icon" & vbCrLf
+        Finally
+            If pf IsNot Nothing Then pf.Dispose()
         End Try
 
 
@@ -739,7 +742,7 @@ Partial Public Class Form1
                     g.DrawLine(p, s, y, 29, y)
                     g.DrawLine(pl, 30, y, 32, y)
                 Else
-                    If y > s Then g.DrawLine(p, s, y, ix, y)
+                    If ix > s Then g.DrawLine(p, s, y, ix, y)
                 End If
             End If
         Next
@@ -1200,9 +1203,11 @@ Partial Public Class Form1
                     Else
                         g.DrawString(tickstr3, Font, Brushes.LightYellow, newcentre, 250.0!, sf)
                         If newcentre < 0 Then
-                            g.DrawString(tickstr3, Font, Brushes.Black, newcentre + 600, 250.0!, sf)
+                            g.DrawString(tickstr3, Font, Brushes.LightYellow, newcentre + 600, 250.0!, sf)
                         End If
                     End If
+                    g.Dispose()
+                    sf.Dispose()
 
                     lastsec = sec
                 End If

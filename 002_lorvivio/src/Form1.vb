@@ -495,23 +495,23 @@ ex2:
         Try
             ' The bitmap is opened by file name only, so it is resolved against the current
             ' directory.
-            Dim bx As Bitmap = New Bitmap(fi.Name)
-            'Does the bitmap have the correct dimensions?
-            If bx.Height <> 256 Or bx.Width <> 16 Then
-                Form5.elog(fi.Name & " should be 256h x 16w" & vbCrLf)
-                Exit Function
-            End If
-            'read the palette by reading in a colour for each bin
-            Dim i As Integer
-            Dim c1 As Color
-            For i = 0 To 255
-                ' Column 8 is sampled bottom-up, so the bottom row becomes level 0. The alpha is
-                ' set to the level, so low levels are more transparent.
-                c1 = bx.GetPixel(8, 255 - i)
-                pal(i) = Color.FromArgb(i, c1)
-            Next
-            bx.Dispose()
-            getpal = True
+            Using bx As Bitmap = New Bitmap(fi.Name)
+                'Does the bitmap have the correct dimensions?
+                If bx.Height <> 256 Or bx.Width <> 16 Then
+                    Form5.elog(fi.Name & " should be 256h x 16w" & vbCrLf)
+                    Exit Function
+                End If
+                'read the palette by reading in a colour for each bin
+                Dim i As Integer
+                Dim c1 As Color
+                For i = 0 To 255
+                    ' Column 8 is sampled bottom-up, so the bottom row becomes level 0. The alpha is
+                    ' set to the level, so low levels are more transparent.
+                    c1 = bx.GetPixel(8, 255 - i)
+                    pal(i) = Color.FromArgb(i, c1)
+                Next
+                getpal = True
+            End Using
         Catch ex As Exception
             getpal = False
         End Try
@@ -521,15 +521,16 @@ ex2:
         Dim IcoHandle As System.IntPtr
         estr &= "icon" & vbCrLf
         Try
-            Dim b As Bitmap = New Bitmap("st.bmp")
-            ' Only 32 x 32 and 64 x 64 bitmaps become the form icon; other sizes keep the existing
-            ' one.
-            If Not ((b.Height = 64 And b.Width = 64) Or (b.Height = 32 And b.Width = 32)) Then
-                Exit Sub
-            End If
-            IcoHandle = b.GetHicon
-            Dim icn As Icon = System.Drawing.Icon.FromHandle(IcoHandle)
-            Me.Icon = icn
+            Using b As Bitmap = New Bitmap("st.bmp")
+                ' Only 32 x 32 and 64 x 64 bitmaps become the form icon; other sizes keep the existing
+                ' one.
+                If Not ((b.Height = 64 And b.Width = 64) Or (b.Height = 32 And b.Width = 32)) Then
+                    Exit Sub
+                End If
+                IcoHandle = b.GetHicon
+                Dim icn As Icon = System.Drawing.Icon.FromHandle(IcoHandle)
+                Me.Icon = icn
+            End Using
         Catch ex As Exception
             estr &= "No icon" & vbCrLf
         End Try
@@ -619,7 +620,7 @@ ex2:
                 g.DrawLine(Pens.LightGoldenrodYellow, 0, j1, 2, j1)
             End If
             If c < 32 Then
-                If j1 > st Then g.DrawLine(p, st, j1, c, j1)
+                If c > st Then g.DrawLine(p, st, j1, c, j1)
             Else
                 g.DrawLine(p, st, j1, 29, j1)
                 g.DrawLine(pl, 30, j1, 32, j1)
@@ -1065,6 +1066,8 @@ ex2:
                             g.DrawString(dsts, Me.Font, Brushes.LightYellow, CInt(actix + 600), 250, mystrformat)
                         End If
                     End If
+                    g.Dispose()
+                    mystrformat.Dispose()
                     lastsec = sec
                 End If
             End If
