@@ -47,21 +47,21 @@ Partial Class Form1
         Me.Timer0 = New System.Windows.Forms.Timer(Me.components)
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
-        Me.ExitToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.FilesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ChecksumMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MDToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CRCToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MakeMessage = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AreYouSureToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SoundcardToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SettingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ScrollMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.wGaussian = New System.Windows.Forms.ToolStripMenuItem()
-        Me.wBlackman = New System.Windows.Forms.ToolStripMenuItem()
-        Me.wHamming = New System.Windows.Forms.ToolStripMenuItem()
+        Me.TickerMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ShowTimeMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.InverseMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExpandMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.HideToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.wBartlett = New System.Windows.Forms.ToolStripMenuItem()
+        Me.NotchMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Nlimit = New System.Windows.Forms.ToolStripMenuItem()
         Me.Average = New System.Windows.Forms.ToolStripMenuItem()
         Me.Av1 = New System.Windows.Forms.ToolStripMenuItem()
@@ -77,7 +77,7 @@ Partial Class Form1
         Me.SepItem = New System.Windows.Forms.ToolStripSeparator()
         Me.SelColourItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ChoseItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.wHanning = New System.Windows.Forms.ToolStripMenuItem()
+        Me.FFTWindowMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ErrorsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.recButton = New System.Windows.Forms.Button()
@@ -353,19 +353,19 @@ Partial Class Form1
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExitToolStripMenuItem1, Me.SoundcardToolStripMenuItem, Me.SettingToolStripMenuItem, Me.AboutToolStripMenuItem, Me.ErrorsToolStripMenuItem})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FilesToolStripMenuItem, Me.SoundcardToolStripMenuItem, Me.SettingToolStripMenuItem, Me.AboutToolStripMenuItem, Me.ErrorsToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(780, 24)
         Me.MenuStrip1.TabIndex = 13
         Me.MenuStrip1.Text = "MenuStrip1"
         '
-        'ExitToolStripMenuItem1
+        'FilesToolStripMenuItem
         '
-        Me.ExitToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MakeMessage, Me.ChecksumMenuItem, Me.AreYouSureToolStripMenuItem})
-        Me.ExitToolStripMenuItem1.Name = "ExitToolStripMenuItem1"
-        Me.ExitToolStripMenuItem1.Size = New System.Drawing.Size(42, 20)
-        Me.ExitToolStripMenuItem1.Text = "Files"
+        Me.FilesToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MakeMessage, Me.ChecksumMenuItem, Me.ExitToolStripMenuItem})
+        Me.FilesToolStripMenuItem.Name = "FilesToolStripMenuItem"
+        Me.FilesToolStripMenuItem.Size = New System.Drawing.Size(42, 20)
+        Me.FilesToolStripMenuItem.Text = "Files"
         '
         'ChecksumMenuItem
         '
@@ -393,11 +393,11 @@ Partial Class Form1
         Me.MakeMessage.Size = New System.Drawing.Size(152, 22)
         Me.MakeMessage.Text = "MakeMessage"
         '
-        'AreYouSureToolStripMenuItem
+        'ExitToolStripMenuItem
         '
-        Me.AreYouSureToolStripMenuItem.Name = "AreYouSureToolStripMenuItem"
-        Me.AreYouSureToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
-        Me.AreYouSureToolStripMenuItem.Text = "Exit"
+        Me.ExitToolStripMenuItem.Name = "ExitToolStripMenuItem"
+        Me.ExitToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.ExitToolStripMenuItem.Text = "Exit"
         '
         'SoundcardToolStripMenuItem
         '
@@ -407,7 +407,7 @@ Partial Class Form1
         '
         'SettingToolStripMenuItem
         '
-        Me.SettingToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ScrollMenuItem1, Me.wGaussian, Me.wBlackman, Me.wHamming, Me.ExpandMenuItem, Me.HideToolStripMenuItem1, Me.wBartlett, Me.Nlimit, Me.Average, Me.ABLToolStripMenuItem1, Me.Peakn, Me.ColourToolStripMenuItem1, Me.wHanning})
+        Me.SettingToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ScrollMenuItem1, Me.TickerMenuItem, Me.ShowTimeMenuItem, Me.InverseMenuItem, Me.ExpandMenuItem, Me.HideToolStripMenuItem1, Me.NotchMenuItem, Me.Nlimit, Me.Average, Me.ABLToolStripMenuItem1, Me.Peakn, Me.ColourToolStripMenuItem1, Me.FFTWindowMenuItem})
         Me.SettingToolStripMenuItem.Name = "SettingToolStripMenuItem"
         Me.SettingToolStripMenuItem.Size = New System.Drawing.Size(56, 20)
         Me.SettingToolStripMenuItem.Text = "Setting"
@@ -419,28 +419,28 @@ Partial Class Form1
         Me.ScrollMenuItem1.Size = New System.Drawing.Size(153, 22)
         Me.ScrollMenuItem1.Text = "Scroll"
         '
-        'wGaussian
+        'TickerMenuItem
         '
-        Me.wGaussian.CheckOnClick = True
-        Me.wGaussian.Name = "wGaussian"
-        Me.wGaussian.Size = New System.Drawing.Size(153, 22)
-        Me.wGaussian.Text = "Ticker"
+        Me.TickerMenuItem.CheckOnClick = True
+        Me.TickerMenuItem.Name = "TickerMenuItem"
+        Me.TickerMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.TickerMenuItem.Text = "Ticker"
         '
-        'wBlackman
+        'ShowTimeMenuItem
         '
-        Me.wBlackman.CheckOnClick = True
-        Me.wBlackman.Name = "wBlackman"
-        Me.wBlackman.Size = New System.Drawing.Size(153, 22)
-        Me.wBlackman.Text = "Show Time"
-        Me.wBlackman.Visible = False
+        Me.ShowTimeMenuItem.CheckOnClick = True
+        Me.ShowTimeMenuItem.Name = "ShowTimeMenuItem"
+        Me.ShowTimeMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.ShowTimeMenuItem.Text = "Show Time"
+        Me.ShowTimeMenuItem.Visible = False
         '
-        'wHamming
+        'InverseMenuItem
         '
-        Me.wHamming.CheckOnClick = True
-        Me.wHamming.Name = "wHamming"
-        Me.wHamming.Size = New System.Drawing.Size(153, 22)
-        Me.wHamming.Text = "Inverse"
-        Me.wHamming.Visible = False
+        Me.InverseMenuItem.CheckOnClick = True
+        Me.InverseMenuItem.Name = "InverseMenuItem"
+        Me.InverseMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.InverseMenuItem.Text = "Inverse"
+        Me.InverseMenuItem.Visible = False
         '
         'ExpandMenuItem
         '
@@ -457,13 +457,13 @@ Partial Class Form1
         Me.HideToolStripMenuItem1.Size = New System.Drawing.Size(153, 22)
         Me.HideToolStripMenuItem1.Text = "Hide Spectrum"
         '
-        'wBartlett
+        'NotchMenuItem
         '
-        Me.wBartlett.CheckOnClick = True
-        Me.wBartlett.Name = "wBartlett"
-        Me.wBartlett.Size = New System.Drawing.Size(153, 22)
-        Me.wBartlett.Text = "Notch"
-        Me.wBartlett.Visible = False
+        Me.NotchMenuItem.CheckOnClick = True
+        Me.NotchMenuItem.Name = "NotchMenuItem"
+        Me.NotchMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.NotchMenuItem.Text = "Notch"
+        Me.NotchMenuItem.Visible = False
         '
         'Nlimit
         '
@@ -574,16 +574,16 @@ Partial Class Form1
         Me.ChoseItem.Size = New System.Drawing.Size(118, 22)
         Me.ChoseItem.Text = "Chooser"
         '
-        'wHanning
+        'FFTWindowMenuItem
         '
-        Me.wHanning.Checked = True
-        Me.wHanning.CheckOnClick = True
-        Me.wHanning.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.wHanning.Name = "wHanning"
-        Me.wHanning.Size = New System.Drawing.Size(153, 22)
-        Me.wHanning.Text = "FFT Window"
-        Me.wHanning.ToolTipText = "Hamming..."
-        Me.wHanning.Visible = False
+        Me.FFTWindowMenuItem.Checked = True
+        Me.FFTWindowMenuItem.CheckOnClick = True
+        Me.FFTWindowMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.FFTWindowMenuItem.Name = "FFTWindowMenuItem"
+        Me.FFTWindowMenuItem.Size = New System.Drawing.Size(153, 22)
+        Me.FFTWindowMenuItem.Text = "FFT Window"
+        Me.FFTWindowMenuItem.ToolTipText = "Hamming..."
+        Me.FFTWindowMenuItem.Visible = False
         '
         'AboutToolStripMenuItem
         '
@@ -789,21 +789,21 @@ Partial Class Form1
     Friend WithEvents Timer0 As System.Windows.Forms.Timer
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
-    Friend WithEvents ExitToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SoundcardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
-    Friend WithEvents AreYouSureToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents SettingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ScrollMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ABLToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HideToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents wHamming As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents wBlackman As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents wHanning As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InverseMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowTimeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FFTWindowMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExpandMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents wGaussian As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TickerMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GainLabel As System.Windows.Forms.Label
     Friend WithEvents InvLabel As System.Windows.Forms.Label
     Friend WithEvents MuteLabel As System.Windows.Forms.Label
@@ -815,7 +815,7 @@ Partial Class Form1
     Friend WithEvents LightBlue As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BlueWhiteItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GrayItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents wBartlett As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NotchMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ColorDialog1 As System.Windows.Forms.ColorDialog
     Friend WithEvents SepItem As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ErrorsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

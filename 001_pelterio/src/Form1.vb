@@ -638,23 +638,23 @@ Partial Public Class Form1
         wtypes = wtypes - 10
         If wtypes > 0 Then
 
-            wBlackman.Visible = True
+            ShowTimeMenuItem.Visible = True
             wtypes = wtypes - 10
             If wtypes > 0 Then
 
-                wHamming.Visible = True
+                InverseMenuItem.Visible = True
                 Nlimit.Visible = True
 
                 wtypes = wtypes - 10
                 If wtypes > 0 Then
 
-                    wHanning.Visible = True
-                    wHanning.Checked = True
+                    FFTWindowMenuItem.Visible = True
+                    FFTWindowMenuItem.Checked = True
                     SpectrumAnalyzer.wintype = 3
                     wtypes = wtypes - 10
                     If wtypes > 0 Then
 
-                        wBartlett.Visible = True
+                        NotchMenuItem.Visible = True
                         Peakn.Visible = True
                         wtypes = wtypes - 10
                         If wtypes > 0 Then
@@ -730,7 +730,7 @@ Partial Public Class Form1
                 End If
 
                 s = 0
-                If SpectrumAnalyzer.anotch(l) And wBartlett.Checked Then
+                If SpectrumAnalyzer.anotch(l) And NotchMenuItem.Checked Then
                     s = 2
 
 
@@ -1073,7 +1073,7 @@ Partial Public Class Form1
                     End If
                 End If
 
-                If y1 <= 0 Or (wBartlett.Checked And SpectrumAnalyzer.anotch(i)) Then
+                If y1 <= 0 Or (NotchMenuItem.Checked And SpectrumAnalyzer.anotch(i)) Then
                     j = 0
 
                 Else
@@ -1225,7 +1225,7 @@ Partial Public Class Form1
         If Me.Visible Then
             Me.PictureBox1.Invalidate()
         End If
-        If Form4.Visible And wGaussian.Checked Then Form4.PictureBox1.Invalidate()
+        If Form4.Visible And TickerMenuItem.Checked Then Form4.PictureBox1.Invalidate()
 
 
     End Sub
@@ -1606,7 +1606,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub AreYouSureToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AreYouSureToolStripMenuItem.Click
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
@@ -1619,8 +1619,8 @@ Partial Public Class Form1
 
     Private Sub SettingToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles SettingToolStripMenuItem.DropDownOpening
         ScrollMenuItem1.Checked = loopscroll
-        wBlackman.Enabled = loopscroll
-        wBlackman.Checked = showtime And loopscroll
+        ShowTimeMenuItem.Enabled = loopscroll
+        ShowTimeMenuItem.Checked = showtime And loopscroll
         HideToolStripMenuItem1.Checked = hidespec
         If ABLToolStripMenuItem1.Checked Then
             Peakn.Checked = False
@@ -1629,7 +1629,7 @@ Partial Public Class Form1
             Peakn.Enabled = True
         End If
         ColourToolStripMenuItem1.Checked = Not GrayItem.Checked
-        wHamming.Checked = inverse
+        InverseMenuItem.Checked = inverse
     End Sub
 
     Private Sub HideToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HideToolStripMenuItem1.Click
@@ -1666,11 +1666,11 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Private Sub InverseToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles wHamming.Click
+    Private Sub InverseMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles InverseMenuItem.Click
         My.Settings.Settings += 1
 
 
-        inverse = wHamming.Checked
+        inverse = InverseMenuItem.Checked
 
 
     End Sub
@@ -1763,10 +1763,10 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub TimeToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles wBlackman.Click
+    Private Sub ShowTimeMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ShowTimeMenuItem.Click
         My.Settings.Settings += 1
         If loopscroll Then
-            showtime = wBlackman.Checked
+            showtime = ShowTimeMenuItem.Checked
         Else
             showtime = False
         End If
@@ -1777,7 +1777,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Brings the check mark in line with wintype. Any non-zero window type is forced to 3.
     ''' </summary>
-    Public Sub ToggleHanningWindow()
+    Public Sub UpdateWindowCheckBox()
         Dim no_windows As Integer
 
         no_windows = 0
@@ -1789,10 +1789,10 @@ Partial Public Class Form1
         If no_windows = 0 Then
 
             SpectrumAnalyzer.wintype = 0
-            wHanning.Checked = False
+            FFTWindowMenuItem.Checked = False
         Else
 
-            wHanning.Checked = True
+            FFTWindowMenuItem.Checked = True
         End If
 
     End Sub
@@ -1806,9 +1806,9 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub Ticker_Click(ByVal sender As Object, ByVal e As EventArgs) Handles wGaussian.Click
+    Private Sub TickerMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TickerMenuItem.Click
         My.Settings.Settings += 1
-        If wGaussian.Checked Then
+        If TickerMenuItem.Checked Then
             If Not _tickerShown Then
 
                 Form4.Show()
@@ -1822,7 +1822,7 @@ Partial Public Class Form1
     End Sub
     Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.SizeChanged
 
-        If ((wGaussian.Checked) And (_tickerShown) And (Me.WindowState = FormWindowState.Minimized)) Then
+        If ((TickerMenuItem.Checked) And (_tickerShown) And (Me.WindowState = FormWindowState.Minimized)) Then
             Form4.Visible = True
         Else
             If _tickerShown Then Form4.Visible = False
@@ -1830,7 +1830,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem1.DropDownOpening
+    Private Sub FilesToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles FilesToolStripMenuItem.DropDownOpening
         If Not Timer1.Enabled And Not Timer2.Enabled Then
             ChecksumMenuItem.Visible = True
             If My.Settings.Is44kHz Then MakeMessage.Visible = True
@@ -2130,14 +2130,14 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub wHanning_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wHanning.Click
-        If wHanning.Checked Then
+    Private Sub FFTWindowMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FFTWindowMenuItem.Click
+        If FFTWindowMenuItem.Checked Then
             SpectrumAnalyzer.wintype = 3
         Else
             SpectrumAnalyzer.wintype = 0
         End If
         My.Settings.Settings += 1
-        ToggleHanningWindow()
+        UpdateWindowCheckBox()
     End Sub
     Private Sub MakeMessage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MakeMessage.Click
 

@@ -542,19 +542,19 @@ ex2:
         ' errors".
         wtypes -= 10
         If wtypes > 0 Then
-            Me.wBlackman.Visible = True
+            Me.ShowTimeMenuItem.Visible = True
             wtypes -= 10
             If wtypes > 0 Then
-                Me.wHamming.Visible = True
+                Me.InverseMenuItem.Visible = True
                 Me.Nlimit.Visible = True
                 wtypes -= 10
                 If wtypes > 0 Then
-                    Me.wHanning.Visible = True
-                    Me.wHanning.Checked = True
+                    Me.FFTWindowMenuItem.Visible = True
+                    Me.FFTWindowMenuItem.Checked = True
                     SpectrumAnalyzer.wintype = 3
                     wtypes -= 10
                     If wtypes > 0 Then
-                        Me.wBartlett.Visible = True
+                        Me.NotchMenuItem.Visible = True
                         Me.Peakn.Visible = True
                         wtypes -= 10
                         If wtypes > 0 Then
@@ -615,7 +615,7 @@ ex2:
             If Not _uds Then j1 = 300 - i Else j1 = i
             st = 0
             ' Notched bins get a short marker, and their bar starts at x = 2 when Notch is on.
-            If SpectrumAnalyzer.anotch(i) And wBartlett.Checked Then
+            If SpectrumAnalyzer.anotch(i) And NotchMenuItem.Checked Then
                 st = 2
                 g.DrawLine(Pens.LightGoldenrodYellow, 0, j1, 2, j1)
             End If
@@ -955,7 +955,7 @@ ex2:
                     End If
                 End If
                 ' now have array values: 0 - 255:  8 bits
-                If prev <= 0 Or (Me.wBartlett.Checked And SpectrumAnalyzer.anotch(j)) Then
+                If prev <= 0 Or (Me.NotchMenuItem.Checked And SpectrumAnalyzer.anotch(j)) Then
                     rt = 0
                 Else
                     If filter.NonLinear Then prev *= 1.2
@@ -1083,7 +1083,7 @@ ex2:
 
         If Me.Visible Then PictureBox1.Invalidate()
 
-        If Form4.Visible And Me.wGaussian.Checked Then
+        If Form4.Visible And Me.TickerMenuItem.Checked Then
             Form4.PictureBox1.Invalidate()
         End If
         Exit Sub
@@ -1386,7 +1386,7 @@ ex2:
         mc.ShowDialog()
     End Sub
 
-    Private Sub AreYouSureToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AreYouSureToolStripMenuItem.Click
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
@@ -1397,8 +1397,8 @@ ex2:
 
     Private Sub SettingToolStripMenuItem_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingToolStripMenuItem.DropDownOpening
         ScrollMenuItem1.Checked = loopscroll
-        Me.wBlackman.Enabled = loopscroll
-        wBlackman.Checked = showtime And loopscroll
+        Me.ShowTimeMenuItem.Enabled = loopscroll
+        ShowTimeMenuItem.Checked = showtime And loopscroll
         Me.HideToolStripMenuItem1.Checked = hidespec
         ' Menu checks are rebuilt from the fields each time the menu opens.
         If Me.ABLToolStripMenuItem1.Checked Then
@@ -1408,7 +1408,7 @@ ex2:
             Me.Peakn.Enabled = True
         End If
         Me.ColourToolStripMenuItem1.Checked = Not GrayItem.Checked
-        Me.wHamming.Checked = inverse
+        Me.InverseMenuItem.Checked = inverse
     End Sub
 
     Private Sub HideToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideToolStripMenuItem1.Click
@@ -1433,9 +1433,9 @@ ex2:
             InvLabel.Text = "Norm"
         End If
     End Sub
-    Private Sub InverseToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wHamming.Click
+    Private Sub InverseMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InverseMenuItem.Click
         My.Settings.Settings += 1
-        inverse = wHamming.Checked
+        inverse = InverseMenuItem.Checked
     End Sub
 
     'Mouse procs
@@ -1515,10 +1515,10 @@ ex2:
     End Sub
 
     'time
-    Private Sub TimeToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wBlackman.Click
+    Private Sub ShowTimeMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowTimeMenuItem.Click
         My.Settings.Settings += 1
         If loopscroll Then
-            showtime = wBlackman.Checked
+            showtime = ShowTimeMenuItem.Checked
         Else
             showtime = False
         End If
@@ -1540,9 +1540,9 @@ ex2:
         My.Settings.Settings += 1
         If lwin = 0 Then
             SpectrumAnalyzer.wintype = 0
-            wHanning.Checked = False
+            FFTWindowMenuItem.Checked = False
         Else
-            wHanning.Checked = True
+            FFTWindowMenuItem.Checked = True
         End If
     End Sub
 
@@ -1554,9 +1554,9 @@ ex2:
         My.Settings.Settings += 1
     End Sub
     'ticker form
-    Private Sub Ticker_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wGaussian.Click
+    Private Sub TickerMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TickerMenuItem.Click
         My.Settings.Settings += 1
-        If Me.wGaussian.Checked Then
+        If Me.TickerMenuItem.Checked Then
             If Not _tickerShown Then
                 Form4.Show()
                 _tickerShown = True
@@ -1613,7 +1613,7 @@ ex2:
     End Sub
 
     Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
-        If Me.wGaussian.Checked And _tickerShown Then
+        If Me.TickerMenuItem.Checked And _tickerShown Then
             If WindowState = FormWindowState.Minimized Then
                 Form4.Visible = True
             Else
@@ -1628,7 +1628,7 @@ ex2:
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.DropDownOpening
+    Private Sub FilesToolStripMenuItem_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilesToolStripMenuItem.DropDownOpening
         If Not (Timer1.Enabled Or Timer2.Enabled) Then
             MDStripMenuItem1.Visible = True
             If My.Settings.Is44kHz Then
@@ -1917,8 +1917,8 @@ ex2:
         filter.NonLinear = Nlimit.Checked
     End Sub
 
-    Private Sub wHanning_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wHanning.Click
-        If wHanning.Checked Then
+    Private Sub FFTWindowMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FFTWindowMenuItem.Click
+        If FFTWindowMenuItem.Checked Then
             SpectrumAnalyzer.wintype = 3
         Else
             SpectrumAnalyzer.wintype = 0

@@ -338,7 +338,7 @@ Module SpectrumAnalyzer
                 RealSpectrum(i) = 0.0 : ImagSpectrum(i) = 0.0
             ElseIf (Form4.Visible) AndAlso ((i < pstbin) Or (i > pstbin + 150)) Then
                 RealSpectrum(i) = 0.0 : ImagSpectrum(i) = 0.0
-            ElseIf ((i >= stbin And i <= (stbin + 300)) AndAlso ((Form1.wBartlett.Checked = True) And anotch(i - stbin) = True)) Then
+            ElseIf ((i >= stbin And i <= (stbin + 300)) AndAlso ((Form1.NotchMenuItem.Checked = True) And anotch(i - stbin) = True)) Then
                 RealSpectrum(i) = 0.0 : ImagSpectrum(i) = 0.0
             ElseIf (Form1.Peakn.Checked = True) Then
                 ' i - stbin is 0..300 here because earlier branches removed every bin outside the

@@ -100,8 +100,8 @@ Partial Public Class Jobs
                    Assert.AreEqual(n + 7, My.Settings.Settings)
                    GetType(Form1).GetField("wtypes", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, 25)
                    GetType(Form1).GetMethod("initialise_windowtypes", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {0})
-                   Assert.IsTrue(f.wBlackman.Available And f.wHamming.Available)
-                   Assert.IsFalse(f.wHanning.Available)
+                   Assert.IsTrue(f.ShowTimeMenuItem.Available And f.InverseMenuItem.Available)
+                   Assert.IsFalse(f.FFTWindowMenuItem.Available)
                End Sub)
     End Sub
 
@@ -173,7 +173,7 @@ Partial Public Class Jobs
                                   m.SaveButton.PerformClick()
                                   m.CancellButton.PerformClick()
                               End Sub, FileAnswer(out), MessageAnswer())
-                   Pick(f.ExitToolStripMenuItem1, f.MakeMessage)
+                   Pick(f.FilesToolStripMenuItem, f.MakeMessage)
                    Assert.AreEqual(Drawing.Color.Red, refused)
                    ' "-" is three one-pixel columns at 1700 Hz (3/4 of 150 ms each), then a 150 ms blank at 1600 Hz.
                    Dim s() As Short = Samples(out)
@@ -206,7 +206,7 @@ Partial Public Class Jobs
                                   m.TestAllButton.PerformClick()
                                   m.CancellButton.PerformClick()
                               End Sub, FileAnswer(font), FileAnswer(out), MessageAnswer(), FileAnswer(all), MessageAnswer())
-                   Pick(f.ExitToolStripMenuItem1, f.MakeMessage)
+                   Pick(f.FilesToolStripMenuItem, f.MakeMessage)
                    Assert.AreEqual("External", fontButton)
                    ' In the loaded font every character is one one-pixel column, then the blank.
                    Assert.AreEqual(6 * (4961 + 6615), Samples(out).Length)
@@ -218,7 +218,7 @@ Partial Public Class Jobs
     <Test> Public Sub TickerWindowShowsTheWaterfallBandWhileMinimised()
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
-                   Pick(f.SettingToolStripMenuItem, f.wGaussian)
+                   Pick(f.SettingToolStripMenuItem, f.TickerMenuItem)
                    Dim ticker As Form4 = My.Forms.Form4
                    Assert.IsTrue(ticker.Visible)
                    ' Windows resizes a window it minimises or restores; Mono does not, so the size change is raised here.
@@ -235,7 +235,7 @@ Partial Public Class Jobs
                        ticker.PictureBox1.DrawToBitmap(shown, New Drawing.Rectangle(0, 0, 600, 151))
                        Assert.AreEqual(Drawing.Color.Red.ToArgb(), shown.GetPixel((10 - f._columnX + 600) Mod 600, 20).ToArgb())
                    End Using
-                   Pick(f.SettingToolStripMenuItem, f.wGaussian)
+                   Pick(f.SettingToolStripMenuItem, f.TickerMenuItem)
                End Sub)
     End Sub
 

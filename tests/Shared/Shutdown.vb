@@ -7,7 +7,7 @@
         Ui.Run(Sub()
                    Dim f As Form1 = Started()
                    Dim count As Integer = My.Settings.stell
-                   f.AreYouSureToolStripMenuItem.PerformClick()
+                   f.ExitToolStripMenuItem.PerformClick()
                    Assert.IsTrue(f.IsDisposed)
                    My.Settings.Reload()
                    Assert.AreEqual(count + 1, My.Settings.stell)

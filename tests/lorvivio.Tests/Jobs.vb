@@ -60,7 +60,7 @@ Imports System.IO
                    Dim digits As String = Path.Combine(Folder, "digits.txt")
                    File.WriteAllText(digits, "123456789")
                    WhenDialog(FileAnswer(digits), MessageAnswer())
-                   Pick(f.ExitToolStripMenuItem1, f.MDStripMenuItem1)
+                   Pick(f.FilesToolStripMenuItem, f.MDStripMenuItem1)
                    StringAssert.Contains("25 F9 E7 94 32 3B 45 38 85 F5 18 1F 1B 62 4D B", Message)
                End Sub)
     End Sub

@@ -108,10 +108,10 @@ Imports System.IO
                    Dim digits As String = Path.Combine(Folder, "digits.txt")
                    File.WriteAllText(digits, "123456789")
                    WhenDialog(FileAnswer(digits), MessageAnswer())
-                   Pick(f.ExitToolStripMenuItem1, f.ChecksumMenuItem, f.MDToolStripMenuItem)
+                   Pick(f.FilesToolStripMenuItem, f.ChecksumMenuItem, f.MDToolStripMenuItem)
                    StringAssert.Contains("25 F9 E7 94 32 3B 45 38 85 F5 18 1F 1B 62 4D B", Message)
                    WhenDialog(FileAnswer(digits), MessageAnswer())
-                   Pick(f.ExitToolStripMenuItem1, f.ChecksumMenuItem, f.CRCToolStripMenuItem)
+                   Pick(f.FilesToolStripMenuItem, f.ChecksumMenuItem, f.CRCToolStripMenuItem)
                    Assert.AreEqual("CRC32 Calculator: CRC32 digits.txt" & vbCrLf & "CBF43926", Message)
                End Sub)
     End Sub
