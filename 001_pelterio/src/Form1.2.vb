@@ -179,7 +179,7 @@ Partial Public Class Form1
 
         End If
     End Sub
-    Private Sub z1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ZoomLabel1.Click, ZoomLabel5.Click, ZoomLabel4.Click, ZoomLabel8.Click, _
+    Private Sub ZoomLabel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ZoomLabel1.Click, ZoomLabel5.Click, ZoomLabel4.Click, ZoomLabel8.Click, _
                   ZoomLabel7.Click, ZoomLabel6.Click, ZoomLabel2.Click, ZoomLabel3.Click
 
         Dim mlab1 As Single
@@ -261,7 +261,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MDStripMenuItem_Click(sender As Object, e As EventArgs) Handles MDToolStripMenuItem.Click
+    Private Sub MDToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MDToolStripMenuItem.Click
         If Not (Timer1.Enabled Or Timer2.Enabled) Then files.ShowMd5Dialog()
 
     End Sub

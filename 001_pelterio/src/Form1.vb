@@ -1384,7 +1384,7 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Private Sub TrackBar2_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar2.ValueChanged, AttCB.Click
+    Private Sub TrackBar2_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar2.ValueChanged, AttCB.Click
         Dim a As Single
         ' Slider values 1 to 20 give a = 20 to 1, so a higher slider value gives more gain. For
         ' example, value 12 gives a = 9, and so 1/45 with Att checked or 15/27 ≈ 0.56 without.
@@ -1555,7 +1555,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MuteCHeckBox_CheckStateChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MuteLabel.MouseClick
+    Private Sub MuteLabel_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MuteLabel.MouseClick
 
         Dim x As Single
         Dim nx As Integer
@@ -1652,7 +1652,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub invertCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles InvLabel.Click
+    Private Sub InvLabel_Click(sender As Object, e As EventArgs) Handles InvLabel.Click
 
         showfreq = 10
         upsidedown = Not upsidedown

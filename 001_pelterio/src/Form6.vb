@@ -75,7 +75,7 @@ Public Class Form6
     Dim ext(576) As Short  'font from file (see also ldfont)
 
     ' Generate .wav file with all defined times and spacings, 16 bit PC samples
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestAllButton.Click
+    Private Sub TestAllButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestAllButton.Click
         SaveButton.Enabled = False
         Me.Enabled = False
         If Rate11025Radio.Checked Then
@@ -622,7 +622,7 @@ Public Class Form6
         ' one inter-word but one not added yet space is added after a word by normal return start
     End Sub
 
-    Private Sub RadioButton1_Click(ByVal sender As System.Object, _
+    Private Sub Option_Click(ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles NoneRB.Click, Tiltrb.Click, _
          Ditherrb.Click, GroupBox1.Click, TextBox1.Click
         If TextBox1.Text.Length > 5 Then SaveButton.Enabled = True
@@ -682,7 +682,7 @@ Public Class Form6
         End If
     End Sub
 
-    Private Sub NwbCB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles WideBandCheck.Click
+    Private Sub WideBandCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles WideBandCheck.Click
         If WideBandCheck.CheckState = CheckState.Unchecked Then
             nLabel.Text = ""
         ElseIf WideBandCheck.CheckState = CheckState.Indeterminate Then
@@ -692,7 +692,7 @@ Public Class Form6
         End If
     End Sub
 
-    Private Sub DblCB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RepeatCheck.Click
+    Private Sub RepeatCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RepeatCheck.Click
         If TextBox1.Text.Length > 5 Then SaveButton.Enabled = True
         If RepeatCheck.CheckState = CheckState.Unchecked Then
             Label3.Text = ""
@@ -706,14 +706,14 @@ Public Class Form6
         End If
     End Sub
 
-    Private Sub Rb11025_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Rate44100Radio.Click, Rate11025Radio.Click, Rate8000Radio.Click
+    Private Sub RateRadio_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Rate44100Radio.Click, Rate11025Radio.Click, Rate8000Radio.Click
         If Rate11025Radio.Checked Or Rate8000Radio.Checked Then
             NoiseCB.Checked = False
             GroupBox2.Enabled = False
         End If
     End Sub
 
-    Private Sub EqpCB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EqualPixelCheck.Click
+    Private Sub EqualPixelCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EqualPixelCheck.Click
         If EqualPixelCheck.Checked Then
             PixelLengthBox.Enabled = True
             coltimeTB.Enabled = False

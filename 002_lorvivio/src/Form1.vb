@@ -1203,7 +1203,7 @@ ex2:
         End If
     End Sub
     'trackbar2  input gain
-    Private Sub TrackBar2_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar2.ValueChanged, AttCB.Click
+    Private Sub TrackBar2_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar2.ValueChanged, AttCB.Click
         Dim mult As Single
         ' TrackBar2 runs 1..20, so gsteps runs 20..1 and gain rises with the slider. Value 12
         ' gives gsteps 9: 1/45 with Att, 5/9 without.
@@ -1337,7 +1337,7 @@ ex2:
 
     End Sub
     'other functions
-    Private Sub MuteCHeckBox_CheckStateChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MuteLabel.MouseClick
+    Private Sub MuteLabel_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MuteLabel.MouseClick
         Dim x As Integer
         Dim v As Single = 0
         x = e.X
@@ -1424,7 +1424,7 @@ ex2:
         End If
         PictureBox1.Location = p
     End Sub
-    Private Sub invertCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InvLabel.Click
+    Private Sub InvLabel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InvLabel.Click
         showfreq = 10
         upsidedown = Not upsidedown
         If upsidedown Then
@@ -1570,7 +1570,7 @@ ex2:
         End If
     End Sub
     'speed up/slow doen
-    Private Sub speedlabel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles speedlabel.MouseClick
+    Private Sub speedlabel_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles speedlabel.MouseClick
         Dim x As Integer
         Dim y As Integer
         x = e.X
@@ -1646,7 +1646,7 @@ ex2:
         End If
     End Sub
     'timewidth
-    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WidthLabel.Click
+    Private Sub WidthLabel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WidthLabel.Click
         If WidthLabel.Text = "Slow" Then
             WidthLabel.Text = "Fast"
             SpectrumAnalyzer.SlowMode = False

@@ -91,7 +91,7 @@ Public Class Form2
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+    Private Sub SaveButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         If init Then
             With My.Settings
                 .WaveOutDevice = ListBox2.SelectedIndex
@@ -118,12 +118,12 @@ Public Class Form2
         Me.Close()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellButton.Click
+    Private Sub CancellButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellButton.Click
         Me.Close()
     End Sub
 
 
-    Private Sub RadioButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Rb48.Click
+    Private Sub Rb48_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Rb48.Click
         If init Then
             is44 = False
             SaveButton.Enabled = True
@@ -138,14 +138,14 @@ Public Class Form2
         End If
     End Sub
 
-    Private Sub RadioButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Rb44.Click
+    Private Sub Rb44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Rb44.Click
         If init Then
             is44 = True
             SaveButton.Enabled = True
         End If
     End Sub
 
-    Private Sub RadioButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Leftrb.Click
+    Private Sub Leftrb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Leftrb.Click
         SaveButton.Enabled = True
     End Sub
 
