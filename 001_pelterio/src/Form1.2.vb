@@ -28,13 +28,13 @@ Partial Public Class Form1
                 y = Int(x * 320)
                 ij2 = y
 
-                ' The brightness is capped at 240, which also keeps the Mergb_ARGO index at 240 or
+                ' The brightness is capped at 240, which also keeps the bluewhite index at 240 or
                 ' less from above.
                 If ij2 > 240 Then ij2 = 240
                 If p3Selected.Checked Then
                     pixel = Color.FromArgb(ij2, selcolor)
                 Else
-                    pixel = Color.FromArgb(Mergb_ARGO(ij2))
+                    pixel = Color.FromArgb(bluewhite(ij2))
                     pixel = Color.FromArgb(240, pixel)
                 End If
 

@@ -51,7 +51,7 @@ Partial Public Class Form1
     Private spec_mar(300) As Integer
     Private notchcnt(300) As Integer
     Friend pkar(300) As Boolean
-    Private Mergb_ARGO() As Integer = {0, 4, 264, 267, 527, 530, 789, 66328, 66588, 66591,
+    Private bluewhite() As Integer = {0, 4, 264, 267, 527, 530, 789, 66328, 66588, 66591,
         66849, 132388, 132647, 132650, 132908, 198447, 198706, 198708, 264503, 264505,
         330299, 330557, 330560, 396354, 396612, 462150, 462408, 527946, 528204, 593998,
         594000, 659794, 660052, 725590, 791383, 791641, 857435, 857437, 923230, 989024,
@@ -1128,7 +1128,7 @@ Partial Public Class Form1
 
                 ElseIf BlueWhiteItem.Checked Then
 
-                    colr = Color.FromArgb(Mergb_ARGO(j))
+                    colr = Color.FromArgb(bluewhite(j))
                     colr = Color.FromArgb(cin2, colr)
 
                 ElseIf MultiItem.Checked Then

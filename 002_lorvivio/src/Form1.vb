@@ -47,7 +47,7 @@ Public Class Form1
     Friend pkar(300) As Boolean
     Friend _ablCounters(300) As Integer
     'ARGO CMS
-    Dim Mergb_ARGO() As Integer = {0, 4, 264, 267, 527, 530, 789, 66328, 66588, 66591, 66849, 132388, _
+    Dim bluewhite() As Integer = {0, 4, 264, 267, 527, 530, 789, 66328, 66588, 66591, 66849, 132388, _
                  132647, 132650, 132908, 198447, 198706, 198708, 264503, 264505, 330299, 330557, 330560, 396354, _
                  396612, 462150, 462408, 527946, 528204, 593998, 594000, 659794, 660052, 725590, 791383, 791641, _
                  857435, 857437, 923230, 989024, 989026, 1054819, 1120613, 1120870, 1186408, 1252201, 1252459, 1318252, _
@@ -997,9 +997,9 @@ ex2:
                     col = Color.FromArgb(avp, 0, 250, 250)
                 Else
                     If BlueWhiteItem.Checked Then
-                        ' Mergb_ARGO is indexed by rt 0..255, so it needs at least 256 entries.
+                        ' bluewhite is indexed by rt 0..255, so it needs at least 256 entries.
                         ' Only its colour part is used, because the alpha is replaced by avp.
-                        col = (Color.FromArgb(Mergb_ARGO(rt)))
+                        col = Color.FromArgb(bluewhite(rt))
                         col = Color.FromArgb(avp, col)
                     Else
                         If MultiItem.Checked Then
