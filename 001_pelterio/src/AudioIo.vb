@@ -83,9 +83,9 @@ Module AudioIo
                     orange = 5
                 End If
                 snd1 = CShort(mx)
-                drbuff(totcnt) = CByte((snd1) And &HFF)
+                drbuff(totcnt) = CByte(snd1 And &HFF)
                 totcnt += 1
-                drbuff(totcnt) = CByte(((snd1) >> 8) And &HFF)
+                drbuff(totcnt) = CByte((snd1 >> 8) And &HFF)
                 totcnt += 1
             Next
         Else

@@ -1464,9 +1464,7 @@ Partial Public Class Form1
 
             doinit()
             If My.Settings.above Then
-                Dim loc_process As Diagnostics.Process = Process.GetCurrentProcess()
-
-                loc_process.PriorityClass = ProcessPriorityClass.AboveNormal
+                Process.GetCurrentProcess.PriorityClass = ProcessPriorityClass.AboveNormal
             End If
 
             ' ishash is cleared when the executable checksum cannot be read.

@@ -1056,14 +1056,14 @@ ex2:
                         End If
                     End If
                     If Me.inverse Then
-                        g.DrawString(dsts, Me.Font, Brushes.Black, CInt(actix), 250, mystrformat)
+                        g.DrawString(dsts, Me.Font, Brushes.Black, actix, 250, mystrformat)
                         If actix < 0 Then
-                            g.DrawString(dsts, Me.Font, Brushes.Black, CInt(actix + 600), 250, mystrformat)
+                            g.DrawString(dsts, Me.Font, Brushes.Black, actix + 600, 250, mystrformat)
                         End If
                     Else
-                        g.DrawString(dsts, Me.Font, Brushes.LightYellow, CInt(actix), 250, mystrformat)
+                        g.DrawString(dsts, Me.Font, Brushes.LightYellow, actix, 250, mystrformat)
                         If actix < 0 Then
-                            g.DrawString(dsts, Me.Font, Brushes.LightYellow, CInt(actix + 600), 250, mystrformat)
+                            g.DrawString(dsts, Me.Font, Brushes.LightYellow, actix + 600, 250, mystrformat)
                         End If
                     End If
                     g.Dispose()
@@ -1279,11 +1279,8 @@ ex2:
             If My.Settings.above Then
                 Diagnostics.Process.GetCurrentProcess.PriorityClass = ProcessPriorityClass.AboveNormal
             End If
-            Dim sb As Boolean
             ' ishash is cleared unless the check of the executable succeeds.
-            sb = CrcChecker.rcrc(My.Application.Info.AssemblyName & ".exe", ishash)
-
-            If sb = False Then ishash = ""
+            If Not CrcChecker.rcrc(My.Application.Info.AssemblyName & ".exe", ishash) Then ishash = ""
         End If
     End Sub
 
@@ -1293,12 +1290,12 @@ ex2:
         filter.clear()
         Dim a As UShort
         Try
-            start = (Diagnostics.Process.GetCurrentProcess.TotalProcessorTime)
+            start = Diagnostics.Process.GetCurrentProcess.TotalProcessorTime
         Catch
             Me.pctlabel.Visible = False
         End Try
 
-        a = CInt(AudioDevice.geterr())
+        a = AudioDevice.geterr()
         ' Bit 1 of geterr means sound could not be set up at all; new settings and a restart are
         ' offered. Bit 2 leaves the program usable for .wav files only.
         If (a And 1) Then
@@ -1342,7 +1339,7 @@ ex2:
         Dim v As Single = 0
         x = e.X
         If x > Me.MuteLabel.Width Then Exit Sub
-        Dim y As Integer = CInt(Me.MuteLabel.Size.Width >> 1)
+        Dim y As Integer = Me.MuteLabel.Size.Width >> 1
         ' The right half steps forward and the left half back, wrapping through 0..4.
         If x > y Then
             mutestat += 1
@@ -1575,7 +1572,7 @@ ex2:
         Dim y As Integer
         x = e.X
         If x > Me.speedlabel.Width Then Exit Sub
-        y = CInt(Me.speedlabel.Size.Width) >> 1
+        y = Me.speedlabel.Size.Width >> 1
         If SpectrumAnalyzer.SlowMode Then
             SpectrumAnalyzer.SlowFrameCount = SpectrumAnalyzer.SlowFrameCount And 3
             ' In slow mode, the right half lowers SlowFrameCount, which lengthens mamax per
