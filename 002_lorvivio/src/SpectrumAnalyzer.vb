@@ -166,7 +166,7 @@ Module SpectrumAnalyzer
     ''' In-place radix-2 complex FFT on the first N entries; N must be a power of two. Bit-reversal
     ''' reordering comes first, then log2(N) butterfly stages.
     ''' </summary>
-    Private Sub bd(ByVal N As Integer)
+    Private Sub fftcomplex(ByVal N As Integer)
         Dim bit As Integer, l1 As Integer, K As Integer, h As Integer, tempr As Single, tempi As Single
         Dim m, i, l, e, J, stage As Integer
         Dim uR, uI, aR, aI As Single
@@ -238,7 +238,7 @@ Module SpectrumAnalyzer
         Next h
         N = CInt(N / 2)
         ' Do complex FFT on even and odd components
-        bd(N)
+        fftcomplex(N)
         N *= 2
         ' Extend Even sequence to be symmetric
         m = N - 1
