@@ -52,13 +52,8 @@ Public Class wavrd
     ''' of file. compl is set last, so the next read never starts into the slot just filled.
     ''' </summary>
     Friend Sub whandlermethod(ByVal iar As System.IAsyncResult)
-        Dim stx As Integer = System.Convert.ToInt32(iar.AsyncState)
         Dim rr As Integer
-        Dim cx As System.IAsyncResult
         rstat = CType(iar.AsyncState, Integer)
-
-        cx = iar
-        rstat = CType(cx.AsyncState, Integer)
         Try
             rr = _stream.EndRead(iar)
         Catch ex As ObjectDisposedException

@@ -38,12 +38,9 @@ Public Class wavrd
         fst.Position = loc
     End Sub
     Friend Sub whandlermethod(ByVal iar As IAsyncResult)
-        Dim result = Convert.ToInt32(iar.AsyncState)
         rstat = CType(iar.AsyncState, Int32)
         ' Next, we call EndRead to get back the result of
         ' the read, passing the IAsyncResult instance.
-        Dim gar As IAsyncResult = iar
-        rstat = CType(gar.AsyncState, Int32)
         Dim bts As Int32
         Try
             bts = fst.EndRead(iar)
