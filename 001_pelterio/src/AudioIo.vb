@@ -16,7 +16,7 @@ Module AudioIo
     Private drbuff(0 To 65536) As Byte
     Private tst As Integer = 0
     Friend is_left, is_diff As Boolean
-    Friend orange As Integer
+    Friend overrange As Integer
     Private rec_ipt As Integer = 0
     Private rec_opt As Integer = 0
     Private rec_cnt As Integer = 0
@@ -71,16 +71,16 @@ Module AudioIo
                 snd2 = BitConverter.ToInt16(buff, i)
                 i += 2
                 ' CInt rounds the halved difference to the nearest value, going to even on .5.
-                ' Values past +/-30000 are clamped and set orange to 5.
+                ' Values past +/-30000 are clamped and set overrange to 5.
                 ds = CInt((CInt(snd1) - snd2) / 2)
                 mx = ds
                 If mx > 30000 Then
                     mx = 30000
-                    orange = 5
+                    overrange = 5
                 End If
                 If mx < -30000 Then
                     mx = -30000
-                    orange = 5
+                    overrange = 5
                 End If
                 snd1 = CShort(mx)
                 drbuff(totcnt) = CByte(snd1 And &HFF)
@@ -135,7 +135,7 @@ Module AudioIo
         For endiy = 0 To x - 2 Step 2
             sz = BitConverter.ToInt16(bbuf, endiy)
             If sz > 30000 Then
-                orange = 5
+                overrange = 5
             End If
 
             buf(indx) = sz

@@ -459,16 +459,16 @@ Partial Public Class Form1
                 Exit While
             End If
             If a = 0 Then Exit Sub
-            ' orang is a countdown: the gain label stays red while it is above 1 and goes back to
+            ' overrange is a countdown: the gain label stays red while it is above 1 and goes back to
             ' the form colour on the last count.
-            If Me.wr.orang > 0 Then
-                If wr.orang = 1 Then
+            If Me.wr.overrange > 0 Then
+                If wr.overrange = 1 Then
                     GainLabel.ForeColor = Me.ForeColor
                 Else
                     GainLabel.ForeColor = System.Drawing.Color.Red
                 End If
 
-                wr.orang -= 1
+                wr.overrange -= 1
             End If
 
             filter.addtobuf(wr.ibuff)
@@ -514,13 +514,13 @@ Partial Public Class Form1
             End If
         End If
 
-        If AudioIo.orange > 0 Then
-            If AudioIo.orange = 1 Then
+        If AudioIo.overrange > 0 Then
+            If AudioIo.overrange = 1 Then
                 GainLabel.ForeColor = Me.ForeColor
             Else
                 GainLabel.ForeColor = System.Drawing.Color.Red
             End If
-            AudioIo.orange = AudioIo.orange - 1
+            AudioIo.overrange = AudioIo.overrange - 1
         End If
 
         filter.addtobuf(mbuf)

@@ -14,7 +14,7 @@ Public Class wavrd
     Private wipt As Integer
     Private wopt As Integer
     Friend _pendingCount As Integer 'had # in buff
-    Friend orang As Integer
+    Friend overrange As Integer
     Private wmyD1 As New System.AsyncCallback(AddressOf whandlermethod)
     Private wstat As Integer
     Private lstat As Integer
@@ -88,7 +88,7 @@ Public Class wavrd
             Dim i2 As Short = 0 : rr = 2048 : Array.Clear(ibuff, 0, 4096)
             For i = 0 To rr - 2 Step 2
                 ibuff(i2) = BitConverter.ToInt16(ldat, wopt * 8192 + i)
-                If ibuff(i2) > 30000 Then orang = 5
+                If ibuff(i2) > 30000 Then overrange = 5
                 ' Each 11025 sample lands on every 4th index, leaving zeros between, so 1024
                 ' samples fill all 4096 entries.
                 i2 += 4S
@@ -97,7 +97,7 @@ Public Class wavrd
             rr = 8192 'readsize
             For i = 0 To rr - 2 Step 2
                 ibuff(i / 2) = BitConverter.ToInt16(ldat, wopt * 8192 + i)
-                If ibuff(i / 2) > 30000 Then orang = 5
+                If ibuff(i / 2) > 30000 Then overrange = 5
             Next
         End If
         Threading.Interlocked.Decrement(_pendingCount)

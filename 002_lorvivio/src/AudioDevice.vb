@@ -14,7 +14,7 @@ Module AudioDevice
     Dim rec_opt As Integer = 0
     Dim rec_cnt As Integer = 0
     Friend is_left, is_diff As Boolean
-    Friend orange As Integer
+    Friend overrange As Integer
     Dim playing, capturing As Boolean
     Dim err As Integer = 0
     Dim mr As Integer
@@ -54,12 +54,12 @@ Module AudioDevice
                 bs = BitConverter.ToInt16(buffer, iptr) : iptr += 2
                 ky = BitConverter.ToInt16(buffer, iptr) : iptr += 2
                 ' Example: inputs of 20000 and -20000 give 20000. Results beyond plus or minus
-                ' 30000 are clipped and flagged in orange.
+                ' 30000 are clipped and flagged in overrange.
                 lds = (CInt(bs) - ky) / 2
                 ' Both statements after Then belong to the If, so the flag is set only when
                 ' clipping.
-                If lds > 30000 Then lds = 30000 : orange = 5
-                If lds < -30000 Then lds = -30000 : orange = 5
+                If lds > 30000 Then lds = 30000 : overrange = 5
+                If lds < -30000 Then lds = -30000 : overrange = 5
                 ky = CShort(lds)
                 drbuff(optr) = CByte(ky And &HFF) : optr += 1
                 drbuff(optr) = CByte((ky >> 8) And &HFF) : optr += 1
@@ -87,7 +87,7 @@ Module AudioDevice
         System.Array.ConstrainedCopy(drbuff, dsp, bbuf, 0, 8192)
         ds = 0
         For i = 0 To xcnt - 2 Step 2
-            ks = BitConverter.ToInt16(bbuf, i) : If ks > 30000 Then orange = 5
+            ks = BitConverter.ToInt16(bbuf, i) : If ks > 30000 Then overrange = 5
             buf(ds) = ks : ds += 1
         Next
         rec_opt += 1 : rec_opt = rec_opt And 7 : rec_cnt -= 1

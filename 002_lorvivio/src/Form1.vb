@@ -398,15 +398,15 @@ Public Class Form1
                 Exit While
             End If
             If r = 0 Then Exit Sub
-            ' orang is a countdown: the label stays red while it is above 1 and returns to normal
+            ' overrange is a countdown: the label stays red while it is above 1 and returns to normal
             ' on the last count.
-            If wr.orang > 0 Then
-                If wr.orang = 1 Then
+            If wr.overrange > 0 Then
+                If wr.overrange = 1 Then
                     GainLabel.ForeColor = Me.ForeColor
                 Else
                     GainLabel.ForeColor = Color.Red
                 End If
-                wr.orang -= 1
+                wr.overrange -= 1
             End If
             filter.addtobuf(wr.ibuff)
             Me.do_stuff()
@@ -444,13 +444,13 @@ Public Class Form1
                 End If
             End If
         End If
-        If AudioDevice.orange > 0 Then
-            If AudioDevice.orange = 1 Then
+        If AudioDevice.overrange > 0 Then
+            If AudioDevice.overrange = 1 Then
                 GainLabel.ForeColor = Me.ForeColor
             Else
                 GainLabel.ForeColor = Color.Red
             End If
-            AudioDevice.orange -= 1
+            AudioDevice.overrange -= 1
         End If
         filter.addtobuf(mbuf)
         Me.do_stuff()

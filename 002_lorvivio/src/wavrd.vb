@@ -11,7 +11,7 @@ Public Class wavrd
     Dim wipt As Int32
     Dim wopt As Int32
     Friend QueuedBlocks As Int32
-    Friend orang As Int32
+    Friend overrange As Int32
     Dim wmyD1 As AsyncCallback = New AsyncCallback(AddressOf whandlermethod)
     Dim wstat As Integer
     Dim lstat As Integer
@@ -79,7 +79,7 @@ Public Class wavrd
             ' ibuff.
             ibuff(j / 2) = System.BitConverter.ToInt16(ldat, wopt * 8192 + j)
             ' Samples above 30000 are close to the 32767 limit and get flagged as near clipping.
-            If ibuff((j / 2)) > 30000 Then orang = 5
+            If ibuff(j / 2) > 30000 Then overrange = 5
             cnt += 1
         Next
         Threading.Interlocked.Decrement(QueuedBlocks)
