@@ -223,7 +223,7 @@ Partial Public Class Form1
         lab.BackColor = System.Drawing.Color.FromName("GradientActiveCaption")
 
         lab.BorderStyle = BorderStyle.FixedSingle
-        ' While a source is running, do_stuff picks up the new zmvalue and keeps the centre
+        ' While a source is running, ProcessBlock picks up the new zmvalue and keeps the centre
         ' itself. The direct update below applies only when stopped and uses the centre f3 from
         ' the old table row.
         If Timer1.Enabled Or Timer2.Enabled Then Exit Sub
@@ -243,7 +243,7 @@ Partial Public Class Form1
 
 
     Private Sub SpdTrackBar_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SpdTrackBar.ValueChanged
-        ' While running, do_stuff applies speed changes. Before init, sother is not yet set up.
+        ' While running, ProcessBlock applies speed changes. Before init, sother is not yet set up.
         ' The label shows Speed * 12.5 ms, e.g. 2 gives 25mS.
         If Timer1.Enabled Or Timer2.Enabled Or init = 0 Then Exit Sub
 
@@ -256,7 +256,7 @@ Partial Public Class Form1
     Private Sub ResLabel_Click(sender As Object, e As EventArgs) Handles ResLabel.Click
         If init = 0 Then Exit Sub
         domaclr = True
-        ' dores makes the next do_stuff rerun sother.inits and clear the averages.
+        ' dores makes the next ProcessBlock rerun sother.inits and clear the averages.
         dores = True
 
     End Sub

@@ -322,7 +322,6 @@ Partial Public Class Form1
 
         If shrect Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         shrect = False
-        shrect = False
         GainLabel.ForeColor = Me.ForeColor
 
         If Not IsNothing(wr) Then
@@ -346,17 +345,16 @@ Partial Public Class Form1
 
     End Sub
 
-    Public Sub do_stuff()
+    Public Sub ProcessBlock()
 
         Dim ix As Integer
-        Dim msecs As Single
-        Dim s As String
+        Dim centrefreq As Single
         Dim pct1 As Single
 
         ' On a zoom change the frequency at the centre row (stbin + 150) is kept. It is measured
         ' with the old bin size before inits changes binsz, then turned back into a start bin.
         If (sother.ZoomLevel <> zmvalue) Or dores Then
-            msecs = ((SpectrumAnalyzer.stbin + 150) * sother.binsz)
+            centrefreq = ((SpectrumAnalyzer.stbin + 150) * sother.binsz)
             sother.ZoomLevel = zmvalue
             sother.Speed = SpdTrackBar.Value
 
@@ -365,7 +363,7 @@ Partial Public Class Form1
             sother.inits(False)
 
             dlyLAB.Text = (sother.dtim).ToString & "mS"
-            SpectrumAnalyzer.stbin = (msecs / sother.binsz) - 150.0!
+            SpectrumAnalyzer.stbin = (centrefreq / sother.binsz) - 150.0!
             ' The clamp keeps the 300-bin window inside binlo to binhi.
             If SpectrumAnalyzer.stbin < sother.binlo Then SpectrumAnalyzer.stbin = sother.binlo
             If SpectrumAnalyzer.stbin > (sother.binhi - 300) Then SpectrumAnalyzer.stbin = sother.binhi - 300
@@ -374,8 +372,7 @@ Partial Public Class Form1
             If sother.Speed <> SpdTrackBar.Value Then
                 sother.Speed = SpdTrackBar.Value
                 sother.setstim()
-                s = CType((sother.Speed * 12.5), String)
-                spdLabel.Text = s & "mS"
+                spdLabel.Text = CType((sother.Speed * 12.5), String) & "mS"
                 domaclr = True
             End If
         End If
@@ -474,7 +471,7 @@ Partial Public Class Form1
             filter.addtobuf(wr.ibuff)
 
 
-            do_stuff()
+            ProcessBlock()
 
         End While
     End Sub
@@ -525,7 +522,7 @@ Partial Public Class Form1
 
         filter.addtobuf(mbuf)
 
-        do_stuff()
+        ProcessBlock()
 
     End Sub
 

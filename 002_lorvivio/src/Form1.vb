@@ -327,7 +327,7 @@ Public Class Form1
 
 
     'common 
-    Sub do_stuff()
+    Sub ProcessBlock()
         Dim res As Integer
         Dim ns As Integer
 
@@ -355,14 +355,14 @@ Public Class Form1
                 Dim elapsedCpuTime As TimeSpan = (Diagnostics.Process.GetCurrentProcess.TotalProcessorTime - start)
                 ' Load is CPU time spent divided by wall time times core count. Example: 0.2 s of
                 ' CPU over 1 s on 4 cores gives 5%. ulabel holds the same ratio since starttime.
-                Dim cpuUsageTotal As Single = (elapsedCpuTime - oldcputime).TotalSeconds / (Environment.ProcessorCount * DateTime.UtcNow.Subtract(lastmonitortime).TotalSeconds)
+                Dim cpuUsageRecent As Single = (elapsedCpuTime - oldcputime).TotalSeconds / (Environment.ProcessorCount * DateTime.UtcNow.Subtract(lastmonitortime).TotalSeconds)
                 lastmonitortime = DateTime.UtcNow
-                Dim tmsec2 As Single = elapsedCpuTime.TotalSeconds / (Environment.ProcessorCount * DateTime.UtcNow.Subtract(starttime).TotalSeconds)
+                Dim cpuUsageTotal As Single = elapsedCpuTime.TotalSeconds / (Environment.ProcessorCount * DateTime.UtcNow.Subtract(starttime).TotalSeconds)
                 oldcputime = elapsedCpuTime
                 Dim cpuPercent As Single
-                If Not Single.IsNaN(cpuUsageTotal) Then
-                    ulabel = Int(tmsec2 * 100.0F).ToString & "%"
-                    cpuPercent = 100.0F * cpuUsageTotal
+                If Not Single.IsNaN(cpuUsageRecent) Then
+                    ulabel = Int(cpuUsageTotal * 100.0F).ToString & "%"
+                    cpuPercent = 100.0F * cpuUsageRecent
                     If cpuPercent < 1.0F Then
                         Me.pctlabel.Text = ""
                     Else
@@ -409,7 +409,7 @@ Public Class Form1
                 wr.overrange -= 1
             End If
             filter.addtobuf(wr.ibuff)
-            Me.do_stuff()
+            Me.ProcessBlock()
         End While
     End Sub
 
@@ -453,7 +453,7 @@ Public Class Form1
             AudioDevice.overrange -= 1
         End If
         filter.addtobuf(mbuf)
-        Me.do_stuff()
+        Me.ProcessBlock()
 
     End Sub
     'timer1 / file play
@@ -1123,7 +1123,7 @@ ex2:
             If r.Width > 0 Then g.DrawImage(_spectrumBitmap, cx, cy, r, GraphicsUnit.Pixel)
         End If
 
-        ' showfreq is set to 10 by wheel and Inv changes and counts down once per do_stuff call,
+        ' showfreq is set to 10 by wheel and Inv changes and counts down once per ProcessBlock call,
         ' so the labels stay for ten processing blocks.
         If showfreq > 0 Then
             ' The frequency per bin differs between the 44.1 kHz and 48 kHz settings. The labels

@@ -26,7 +26,7 @@ Imports System.IO
     End Sub
 
     ''' <summary>
-    ''' Feeds a .wav through wavrd, filter and SpectrumAnalyzer as Form1.do_stuff does at zoom 5, and
+    ''' Feeds a .wav through wavrd, filter and SpectrumAnalyzer as Form1.ProcessBlock does at zoom 5, and
     ''' returns the peak bin of each waterfall row and of each overview frame.
     ''' </summary>
     Private Shared Sub Peaks(ByVal file As String, ByVal rows As List(Of Integer), ByVal overview As List(Of Integer), Optional ByVal tops As List(Of Single) = Nothing)
