@@ -5,10 +5,8 @@ Imports System.Security.Cryptography
 ''' Holds a single recording stream, fst, at a time.
 ''' </summary>
 Module files
-    Private afst As System.IO.FileStream
     Private fi As System.IO.FileInfo
     Private fd As System.IO.DirectoryInfo
-    Private mfn As String = "testwrite.wav"
     Private er As Integer
     Private fst As System.IO.FileStream
 
@@ -105,8 +103,6 @@ Module files
         Return ""
     End Function
     Friend Sub handlermethod(ByVal iar As IAsyncResult)
-        Dim myp As Integer
-        myp = Convert.ToInt32(iar.AsyncState)
         rstat = CInt(iar.AsyncState)
         fst.EndWrite(iar)
         ' Set once the write has ended, so neither the next write nor closewr overlaps it.
@@ -119,15 +115,12 @@ Module files
     Friend Function dowrite(ByVal mb() As Byte) As String
         If (lstat <> rstat) Then Return "async write error"
         If Not compl Then Return "async not completed"
-        Dim [async] As IAsyncResult
-        Dim ke As Integer = mb.Length
         Try
             compl = False
-            [async] = fst.BeginWrite(mb, 0, ke, myD1, stat)
+            fst.BeginWrite(mb, 0, mb.Length, myD1, stat)
             lstat = stat
             stat += 1
         Catch exc As Exception
-            [async] = Nothing
             compl = True
             Return "write error"
         End Try
@@ -139,7 +132,6 @@ Module files
     ''' first.
     ''' </summary>
     Friend Sub closewr()
-        Dim w As Integer = 0
         Dim t As Long, ba() As Byte = New Byte(3) {}, st As Integer
         Do Until compl ' the last write may still be pending
             Threading.Thread.Sleep(1)
